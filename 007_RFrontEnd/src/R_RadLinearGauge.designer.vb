@@ -1,0 +1,2 @@
+Partial Class R_RadLinearGauge
+End Class

@@ -1,0 +1,7 @@
+''' <summary>
+''' ByMover is zero, so it is the default for unassigned values.
+''' </summary>
+Public Enum R_eMoveAction
+    ByMover
+    ByDragDrop
+End Enum

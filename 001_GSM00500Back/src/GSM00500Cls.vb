@@ -490,7 +490,7 @@ Public Class GSM00500Cls
                       " WHERE  A.CPROPERTY_ID = '" + EscapeSql(poParam.CPROPERTY_ID) + "'  AND A.CDEPT_CODE ='" + EscapeSql(poParam.cDeptCode) + "' " & _
                       " AND B.LACTIVE_FLAG = 0")
             loRtn = loDb.SqlExecObjectQuery(Of Integer)(lcQuery, loConn, False).FirstOrDefault
-            If loRtn > 1 Then
+            If loRtn > 0 Then
                 loEx.Add(R_Utility.R_GetError(GetType(Resources_Dummy_Class), "PSCHECKACTIVATE"))
                 Exit Try
             End If

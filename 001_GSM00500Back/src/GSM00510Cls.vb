@@ -50,7 +50,7 @@ Public Class GSM00510Cls
             If loRtn = 0 Then
                 loEx.Add(R_Utility.R_GetError(GetType(Resources_Dummy_Class),
                                              "PSCANNOTDELETE"))
-                Return
+                Exit Try
             End If
 
             lcQuery = String.Format("DELETE GSM_DEPT_USER WHERE CPROPERTY_ID = '" + _
@@ -59,7 +59,7 @@ Public Class GSM00510Cls
         Catch ex As Exception
             loEx.Add(ex)
         Finally
-            ' This cleanup runs on every exit, including the early Return paths inside Try.
+            ' This cleanup runs on every exit, including the early Exit Try paths inside Try.
             If loConn IsNot Nothing Then
                 If loConn.State <> ConnectionState.Closed Then
                     loConn.Close()
@@ -141,7 +141,7 @@ Public Class GSM00510Cls
                 If loRtn > 0 Then
                     loEx.Add(R_Utility.R_GetError(GetType(Resources_Dummy_Class),
                                                 "PSUSEREXIST"))
-                    Return
+                    Exit Try
                 Else
                     ' The user must exist in SAM_USER before being added. This runs only after the
                     ' duplicate check has passed.
@@ -152,7 +152,7 @@ Public Class GSM00510Cls
                     If loRtn = 0 Then
                         loEx.Add(R_Utility.R_GetError(GetType(Resources_Dummy_Class),
                                                 "PSUSERNOTFOUND"))
-                        Return
+                        Exit Try
                     End If
 
                     ' The creation date comes from the database server's GETDATE, not from the

@@ -9,7 +9,7 @@ Public Class R_CrystalOptionButton
     ''' </summary>
     Dim _eText As R_TextCrystalButton = R_TextCrystalButton.Print
 
-    <Bindable(False), Browsable(True), DefaultValue(R_eCrystalOutputOption.PRINTER), Category("Sollania FrontEnd Library"), _
+    <Bindable(False), Browsable(True), DefaultValue(R_eCrystalOutputOption.Print), Category("Sollania FrontEnd Library"), _
      Description("Crystal Output Option")> _
     Public Property R_OutputOption() As R_eCrystalOutputOption
         Get
@@ -99,7 +99,7 @@ Public Class R_CrystalOptionButton
         End Set
     End Property
 
-    <Browsable(True), DefaultValue(R_eReportMode.RunMode), Category("Sollania FrontEnd Library"), _
+    <Browsable(True), DefaultValue(R_eReportMode.NormalMode), Category("Sollania FrontEnd Library"), _
     Description("Set this to DisplayMode if you want to display report without getting data.")> _
     Public Property R_ReportMode() As R_eReportMode
         Get

@@ -1,0 +1,3 @@
+' placeholder
+Namespace Telerik.WinControls.UI
+End Namespace

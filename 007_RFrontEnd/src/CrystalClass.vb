@@ -1,6 +1,6 @@
 Imports R_Common
 Imports R_FrontEnd.R_FrontEndGlobal
-Imports R_GlobalVar
+Imports R_FrontEnd.R_GlobalVar
 Imports R_FrontEndResources
 Imports CrystalDecisions.CrystalReports.Engine
 Imports CrystalDecisions.Shared

@@ -1,5 +1,5 @@
 Imports System.ComponentModel
-Imports R_eText
+Imports R_FrontEnd.R_eText
 
 Public Class R_CrystalOptionButton
     ''' <summary>

@@ -21,7 +21,7 @@ Partial Class R_EmailTemplateForm
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container()
         Me.pnlEditor = New R_FrontEnd.R_RadPanel()
-        Me.btnRtnPopup = New R_Common.R_ReturnPopUp()
+        Me.btnRtnPopup = New R_FrontEnd.R_ReturnPopUp()
         Me.R_RadLabel1 = New R_FrontEnd.R_RadLabel(Me.components)
         Me.R_RadLabel2 = New R_FrontEnd.R_RadLabel(Me.components)
         Me.txtTemplateID = New R_FrontEnd.R_RadTextBox(Me.components)
@@ -42,7 +42,7 @@ Partial Class R_EmailTemplateForm
             Or System.Windows.Forms.AnchorStyles.Right, System.Windows.Forms.AnchorStyles)
         Me.pnlEditor.Location = New System.Drawing.Point(12, 61)
         Me.pnlEditor.Name = "pnlEditor"
-        Me.pnlEditor.R_BorderStyle = R_Common.R_eBorderStyle.Solid
+        Me.pnlEditor.R_BorderStyle = R_FrontEnd.R_eBorderStyle.Solid
         Me.pnlEditor.R_ConductorGridSource = Nothing
         Me.pnlEditor.R_ConductorSource = Nothing
         Me.pnlEditor.Size = New System.Drawing.Size(753, 407)
@@ -62,7 +62,7 @@ Partial Class R_EmailTemplateForm
         Me.R_RadLabel1.Font = New System.Drawing.Font("Calibri", 9.0!)
         Me.R_RadLabel1.Location = New System.Drawing.Point(13, 13)
         Me.R_RadLabel1.Name = "R_RadLabel1"
-        Me.R_RadLabel1.R_FontType = R_Common.R_FontTypeEnumeration.eFontType.Reguler
+        Me.R_RadLabel1.R_FontType = R_FrontEnd.R_FontTypeEnumeration.eFontType.Reguler
         Me.R_RadLabel1.R_ResourceId = "_CTEMPLATE_ID"
         Me.R_RadLabel1.Size = New System.Drawing.Size(100, 18)
         Me.R_RadLabel1.TabIndex = 3
@@ -74,7 +74,7 @@ Partial Class R_EmailTemplateForm
         Me.R_RadLabel2.Font = New System.Drawing.Font("Calibri", 9.0!)
         Me.R_RadLabel2.Location = New System.Drawing.Point(13, 37)
         Me.R_RadLabel2.Name = "R_RadLabel2"
-        Me.R_RadLabel2.R_FontType = R_Common.R_FontTypeEnumeration.eFontType.Reguler
+        Me.R_RadLabel2.R_FontType = R_FrontEnd.R_FontTypeEnumeration.eFontType.Reguler
         Me.R_RadLabel2.R_ResourceId = "_CTEMPLATE_DESC"
         Me.R_RadLabel2.Size = New System.Drawing.Size(120, 18)
         Me.R_RadLabel2.TabIndex = 4
@@ -127,7 +127,7 @@ Partial Class R_EmailTemplateForm
 
     End Sub
     Friend WithEvents pnlEditor As R_FrontEnd.R_RadPanel
-    Friend WithEvents btnRtnPopup As R_Common.R_ReturnPopUp
+    Friend WithEvents btnRtnPopup As R_FrontEnd.R_ReturnPopUp
     Friend WithEvents R_RadLabel1 As R_FrontEnd.R_RadLabel
     Friend WithEvents R_RadLabel2 As R_FrontEnd.R_RadLabel
     Friend WithEvents txtTemplateID As R_FrontEnd.R_RadTextBox

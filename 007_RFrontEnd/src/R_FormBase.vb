@@ -356,7 +356,7 @@ Public Class R_FormBase
 						' A failed lock drops the header and its child conductors to "V" and
 						' reports EFC040; a successful one restores R_Access. Unlock never
 						' changes access.
-						If peLockUnlock = R_Common.R_eLockUnlock.Lock Then
+						If peLockUnlock = R_FrontEnd.R_eLockUnlock.Lock Then
 							If llSucessLock = True Then
 								''lock sucess
 								R_SetAlreadyLocked(True)

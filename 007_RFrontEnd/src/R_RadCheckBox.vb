@@ -240,7 +240,7 @@ Public Class R_RadCheckBox
 
 #Region "FontType"
     Private _FontType As R_FontTypeEnumeration.eFontType
-    <Category("Sollania FrontEnd Library"), Description("Font type that will be used in current control."), DefaultValue(R_FontTypeEnumeration.eFontType.Default)>
+    <Category("Sollania FrontEnd Library"), Description("Font type that will be used in current control."), DefaultValue(R_FontTypeEnumeration.eFontType.Reguler)>
     Public Property R_FontType As R_FontTypeEnumeration.eFontType Implements R_IFontType.R_FontType
         Get
             Return _FontType

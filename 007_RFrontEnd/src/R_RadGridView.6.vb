@@ -223,7 +223,7 @@ Partial Public Class R_RadGridView
 
                 llCancel = False
                 If Me.R_GridMode = R_eGridMode.Edit Then
-                    If FlagSaveConfirmation And Me.R_GridType = R_eGridType.Original Then
+                    If R_GlobalVar.FlagSaveConfirmation And Me.R_GridType = R_eGridType.Original Then
                         Dim lcResult As DialogResult
                         ' Confirmation is asked only for Original grids with FlagSaveConfirmation
                         ' set. Yes continues to validation; No cancels and the row is put back
@@ -245,7 +245,7 @@ Partial Public Class R_RadGridView
                 ElseIf Me.R_GridMode = R_eGridMode.Add Then
                     'check dirty validating'
                     If e.Row.Tag = "Dirty" Then
-                        If FlagSaveConfirmation And Me.R_GridType = R_eGridType.Original Then
+                        If R_GlobalVar.FlagSaveConfirmation And Me.R_GridType = R_eGridType.Original Then
                             Dim lcResult As DialogResult
                             Dim lcMsg As String = R_Utility.R_GetMessage(GetType(Resources_Dummy_Class), "SaveConf", Threading.Thread.CurrentThread.CurrentUICulture, "R_FrontEnd_msgrsc")
                             Dim Header As String = R_Utility.R_GetMessage(GetType(Resources_Dummy_Class), "SaveHeader", Threading.Thread.CurrentThread.CurrentUICulture, "R_FrontEnd_msgrsc")

@@ -308,7 +308,7 @@ Partial Public Class R_RadGridView
 
     <Category("Sollania Grid Type"),
     Description("Grid Type of current grid"),
-    DefaultValue(R_eGridType.Background)>
+    DefaultValue(R_eGridType.Original)>
     Public Property R_GridType() As R_eGridType
         Get
             Return _eGridType
@@ -431,7 +431,7 @@ Partial Public Class R_RadGridView
 
     <Category("Sollania Font Type"),
     Description("Font type that will be used in current control."),
-    DefaultValue(R_FontTypeEnumeration.eFontType.Rubik)>
+    DefaultValue(R_FontTypeEnumeration.eFontType.Reguler)>
     Public Property R_FontType() As eFontType Implements R_IFontType.R_FontType
         Get
             Return _FontType

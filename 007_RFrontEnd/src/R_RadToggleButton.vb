@@ -215,7 +215,7 @@ Partial Public Class R_RadToggleButton
 
     <System.ComponentModel.Category("Sollania FrontEnd Library")> _
     <System.ComponentModel.Description("Font type that will be used in current control.")> _
-    <System.ComponentModel.DefaultValue(R_FontTypeEnumeration.eFontType.SystemDefault)> _
+    <System.ComponentModel.DefaultValue(R_FontTypeEnumeration.eFontType.Reguler)> _
     Public Property R_FontType() As R_FontTypeEnumeration.eFontType Implements R_IFontType.R_FontType
         Get
             Return _FontType

@@ -58,7 +58,7 @@ Partial Class R_TakingPictureForm
         Me.rrddlCameraList.Name = "rrddlCameraList"
         Me.rrddlCameraList.R_ConductorGridSource = Nothing
         Me.rrddlCameraList.R_ConductorSource = Nothing
-        Me.rrddlCameraList.R_FontType = R_Common.R_FontTypeEnumeration.eFontType.Reguler
+        Me.rrddlCameraList.R_FontType = R_FrontEnd.R_FontTypeEnumeration.eFontType.Reguler
         Me.rrddlCameraList.Size = New System.Drawing.Size(300, 20)
         Me.rrddlCameraList.TabIndex = 1
         Me.rrddlCameraList.ValueMember = "Name"
@@ -75,7 +75,7 @@ Partial Class R_TakingPictureForm
         Me.rrbChangeCamera.R_ConductorGridSource = Nothing
         Me.rrbChangeCamera.R_ConductorSource = Nothing
         Me.rrbChangeCamera.R_DescriptionId = Nothing
-        Me.rrbChangeCamera.R_FontType = R_Common.R_FontTypeEnumeration.eFontType.Reguler
+        Me.rrbChangeCamera.R_FontType = R_FrontEnd.R_FontTypeEnumeration.eFontType.Reguler
         Me.rrbChangeCamera.R_ResourceId = Nothing
         Me.rrbChangeCamera.Size = New System.Drawing.Size(200, 24)
         Me.rrbChangeCamera.TabIndex = 2
@@ -89,7 +89,7 @@ Partial Class R_TakingPictureForm
         Me.rrbCapture.R_ConductorGridSource = Nothing
         Me.rrbCapture.R_ConductorSource = Nothing
         Me.rrbCapture.R_DescriptionId = Nothing
-        Me.rrbCapture.R_FontType = R_Common.R_FontTypeEnumeration.eFontType.Reguler
+        Me.rrbCapture.R_FontType = R_FrontEnd.R_FontTypeEnumeration.eFontType.Reguler
         Me.rrbCapture.R_ResourceId = Nothing
         Me.rrbCapture.Size = New System.Drawing.Size(300, 64)
         Me.rrbCapture.TabIndex = 3
@@ -104,7 +104,7 @@ Partial Class R_TakingPictureForm
         Me.rrbConfiguration.R_ConductorGridSource = Nothing
         Me.rrbConfiguration.R_ConductorSource = Nothing
         Me.rrbConfiguration.R_DescriptionId = Nothing
-        Me.rrbConfiguration.R_FontType = R_Common.R_FontTypeEnumeration.eFontType.Reguler
+        Me.rrbConfiguration.R_FontType = R_FrontEnd.R_FontTypeEnumeration.eFontType.Reguler
         Me.rrbConfiguration.R_ResourceId = Nothing
         Me.rrbConfiguration.Size = New System.Drawing.Size(200, 63)
         Me.rrbConfiguration.TabIndex = 4
@@ -129,7 +129,7 @@ Partial Class R_TakingPictureForm
         Me.rrbSave.R_ConductorGridSource = Nothing
         Me.rrbSave.R_ConductorSource = Nothing
         Me.rrbSave.R_DescriptionId = Nothing
-        Me.rrbSave.R_FontType = R_Common.R_FontTypeEnumeration.eFontType.Reguler
+        Me.rrbSave.R_FontType = R_FrontEnd.R_FontTypeEnumeration.eFontType.Reguler
         Me.rrbSave.R_ResourceId = Nothing
         Me.rrbSave.Size = New System.Drawing.Size(200, 64)
         Me.rrbSave.TabIndex = 4

@@ -2,6 +2,7 @@ Public Enum R_eGridType
     BatchUpdating = 0
     Navigator
     Original
+    Detail
 End Enum
 Public Enum R_eGridFilter
     Basic = 0

@@ -112,12 +112,12 @@ Public NotInheritable Class R_Utility
     End Function
 
     ''' <summary>
-    ''' Base64 SHA-256 of the user id followed by the password, so equal passwords of two users
-    ''' give different hashes.
+    ''' Base64 SHA-256 of the lower-cased user id followed by the password, so equal passwords of
+    ''' two users give different hashes and the user id's case does not matter.
     ''' </summary>
     Public Shared Function HashPassword(ByVal pcPassword As String, ByVal pcUserId As String) As String
         Using loSha As SHA256 = SHA256.Create()
-            Return Convert.ToBase64String(loSha.ComputeHash(Encoding.UTF8.GetBytes(pcUserId & pcPassword)))
+            Return Convert.ToBase64String(loSha.ComputeHash(Encoding.UTF8.GetBytes(pcUserId.ToLowerInvariant() & pcPassword)))
         End Using
     End Function
 

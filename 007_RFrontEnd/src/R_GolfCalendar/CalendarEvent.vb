@@ -4,7 +4,7 @@ Namespace R_GolfCalendar
 ''' </summary>
 Friend Class CalendarEvent
     Public Property EventArea As Drawing.Rectangle
-    Public Property CalendarEvent As IEvent
+    Public Property [Event] As IEvent
     Public Property CalendarDate As Date
 End Class
 End Namespace

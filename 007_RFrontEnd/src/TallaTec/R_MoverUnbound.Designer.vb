@@ -1,5 +1,5 @@
 Imports R_FrontEnd
-Namespace Global.TallaTec
+Namespace Global.R_FrontEnd
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class R_MoverUnbound
     Inherits System.Windows.Forms.UserControl

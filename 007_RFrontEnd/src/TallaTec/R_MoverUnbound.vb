@@ -4,7 +4,7 @@ Imports R_Common
 Imports Telerik.WinControls.Data
 Imports Telerik.WinControls.UI
 
-Namespace Global.TallaTec
+Namespace Global.R_FrontEnd
 Public Class R_MoverUnbound
     Inherits UserControl
     Implements ISupportInitialize

@@ -73,7 +73,7 @@ Public Class ReportEngine
             If ReportOutput = eReportOutput.Pdf Then
                 _CrystalClass.R_CrystalOutput = R_eCrystalOutputOption.Pdf
             Else
-                _CrystalClass.R_CrystalOutput = R_eCrystalOutputOption.Rpt
+                _CrystalClass.R_CrystalOutput = R_eCrystalOutputOption.Crystal
             End If
             _CrystalClass.R_OverrideFilePath = True
 

@@ -290,7 +290,7 @@ Module GeneratePDFtoStorageProgram
                         .H_eReferenceDate = getMessagefromResources("H_eReferenceDate"),
                         .H_UNIT = getMessagefromResources("H_UNIT"),
                         .H_OvertimeRequestDate = getMessagefromResources("H_OvertimeRequestDate"),
-                        .H_Zone = getMessagefromResources("H_Zone"),
+                        .H_Zone = getMessagefromResources("H_ZONE"),
                         .H_Please = getMessagefromResources("H_Please"),
                         .H_OvertimePeriod = getMessagefromResources("H_OvertimePeriod")
                     }

@@ -50,6 +50,7 @@ Public Class R_PivotForm : Inherits R_FormBase
                 IO.Directory.CreateDirectory(path)
             End If
             Dim exporter As New PivotExportToExcelML(rrpgPivot)
+            AddHandler exporter.PivotExcelCellFormatting, AddressOf Exporter_PivotExcelCellFormatting
 
             ' The name follows Pivot-yyyyMMdd-HHmmss.xls, so two exports within the same second
             ' target the same file.

@@ -100,7 +100,7 @@ Public Class StandInConnection
 
         mcDataSource = CStr(loBuilder("Data Source"))
         llNew = Not File.Exists(mcDataSource)
-        moSqlite = New SqliteConnection("Data Source=" & mcDataSource)
+        moSqlite = New SqliteConnection("Data Source=" & mcDataSource & ";Enlist=N")
         moSqlite.Open()
         moEngine = New TSqlEngine(moSqlite)
         If llNew AndAlso lcSchema IsNot Nothing Then

@@ -5,6 +5,7 @@ Friend Module R_RadControlExt
     ''' <summary>
     ''' mengubah text sesuai dengan culture dan resourceManager
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Public Sub setTextLanguageBased(poControl As Telerik.WinControls.RadControl, poControlLanguage As Object)
         ' poControlLanguage is late-bound and must expose R_ResourceId. Resources are looked up in
         ' an assembly named after the form's namespace plus "Resources". For namespace "Abc" the

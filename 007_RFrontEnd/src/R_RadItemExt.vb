@@ -9,6 +9,7 @@ Friend Module R_RadItemExt
     ''' "Sales" becomes "SalesResources". If the marker type isn't found, the caption stays as it
     ''' is.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Public Sub setTextLanguageBased(ByVal poControl As RadItem, ByVal poControlLanguage As Object)
         Try
             Dim loType As Type
@@ -60,6 +61,7 @@ Friend Module R_RadItemExt
     ''' All font types use Calibri. A font type not listed below keeps the default of Calibri 9
     ''' regular.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Public Sub setFont(ByVal poControl As RadItem, ByVal poFont As R_IFontType)
         Dim lcFont As String = "Calibri"
         Dim liFontSize As Integer = 9

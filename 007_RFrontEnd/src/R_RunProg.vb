@@ -250,7 +250,7 @@ Partial Public Class R_RunProg
                         loDockWindowChild.R_Form = poTargetForm
                         loDockWindowChild.AutoScroll = True
 
-                        CType(poTargetForm, R_IFormBase)._InitFromMaster(loParam, R_eFormModel.RunProg)
+                        CType(poTargetForm, R_IFormBase)._InitFromMaster(loParam, R_eFormModel.RunProg, Me)
                     End If
                 Next
 

@@ -1,3 +1,0 @@
-' placeholder
-Namespace Telerik.WinControls.UI
-End Namespace

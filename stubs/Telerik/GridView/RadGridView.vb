@@ -244,15 +244,6 @@ Namespace Telerik.WinControls.UI
             End Set
         End Property
 
-        Public Property AllowRowReorder As Boolean
-            Get
-                Return _MasterTemplate.AllowRowReorder
-            End Get
-            Set(value As Boolean)
-                _MasterTemplate.AllowRowReorder = value
-            End Set
-        End Property
-
         Public Property [ReadOnly] As Boolean
             Get
                 Return _MasterTemplate.ReadOnly
@@ -280,42 +271,6 @@ Namespace Telerik.WinControls.UI
             End Set
         End Property
 
-        Public Property EnableCustomGrouping As Boolean
-            Get
-                Return _MasterTemplate.EnableCustomGrouping
-            End Get
-            Set(value As Boolean)
-                _MasterTemplate.EnableCustomGrouping = value
-            End Set
-        End Property
-
-        Public Property EnableFiltering As Boolean
-            Get
-                Return _MasterTemplate.EnableFiltering
-            End Get
-            Set(value As Boolean)
-                _MasterTemplate.EnableFiltering = value
-            End Set
-        End Property
-
-        Public Property EnableSorting As Boolean
-            Get
-                Return _MasterTemplate.EnableSorting
-            End Get
-            Set(value As Boolean)
-                _MasterTemplate.EnableSorting = value
-            End Set
-        End Property
-
-        Public Property EnableCustomSorting As Boolean
-            Get
-                Return _MasterTemplate.EnableCustomSorting
-            End Get
-            Set(value As Boolean)
-                _MasterTemplate.EnableCustomSorting = value
-            End Set
-        End Property
-
         Public Property ShowFilteringRow As Boolean
             Get
                 Return _MasterTemplate.ShowFilteringRow
@@ -325,17 +280,15 @@ Namespace Telerik.WinControls.UI
             End Set
         End Property
 
-        Public Property ShowGroupedColumns As Boolean
-            Get
-                Return _MasterTemplate.ShowGroupedColumns
-            End Get
-            Set(value As Boolean)
-                _MasterTemplate.ShowGroupedColumns = value
-            End Set
-        End Property
-
-        ''' <summary>Kept as set (no group panel is shown).</summary>
+        ''' <summary>Kept as set: there is no sorting, filtering, grouping or group panel here.</summary>
         Public Property ShowGroupPanel As Boolean
+        Public Property ShowGroupedColumns As Boolean
+        Public Property EnableFiltering As Boolean
+        Public Property EnableSorting As Boolean = True
+        Public Property EnableCustomSorting As Boolean
+        Public Property EnableCustomGrouping As Boolean
+        ''' <summary>A data row may be dragged to another position.</summary>
+        Public Property AllowRowReorder As Boolean
         Public Property EnableFastScrolling As Boolean
         Public Property ClipboardPasteMode As GridViewClipboardPasteMode = GridViewClipboardPasteMode.Enable
         Public Property BeginEditMode As RadGridViewBeginEditMode = RadGridViewBeginEditMode.BeginEditOnKeystrokeOrF2
@@ -618,7 +571,7 @@ Namespace Telerik.WinControls.UI
             If loTarget Is Nothing Then loTarget = Rows.FirstOrDefault()
             If loTarget Is Nothing AndAlso TypeOf _CurrentRow Is GridViewNewRowInfo AndAlso ShowsNewRow Then loTarget = _CurrentRow
             If loTarget IsNot _CurrentRow Then SetCurrentRowCore(loTarget, False) Else RefreshView()
-            RaiseEvent DataBindingComplete(Me, New GridViewBindingCompleteEventArgs(ListChangedType.Reset))
+            RaiseEvent DataBindingComplete(Me, New GridViewBindingCompleteEventArgs())
         End Sub
 
         ''' <summary>A column for each simple item property no column shows; generated columns of other properties go.</summary>
@@ -752,6 +705,10 @@ Namespace Telerik.WinControls.UI
 
         ''' <summary>Columns, editing rights or the template's look changed.</summary>
         Friend Sub OnTemplateChanged()
+            If _CurrentColumn IsNot Nothing AndAlso Not Columns.Contains(TryCast(_CurrentColumn, GridViewDataColumn)) Then
+                If IsInEditMode Then CancelEdit()
+                _CurrentColumn = Columns.FirstOrDefault(Function(x) x.IsVisible)
+            End If
             If _ChangeDepth > 0 Then _NewRowFixPending = True Else FixHiddenNewRow()
             RefreshView()
         End Sub
@@ -1172,7 +1129,7 @@ Namespace Telerik.WinControls.UI
 
         Private Sub PasteCell()
             If ClipboardPasteMode = GridViewClipboardPasteMode.Disable OrElse Not Clipboard.ContainsText() Then Return
-            Dim loArgs As New GridViewClipboardEventArgs(DataFormats.Text, Clipboard.GetDataObject())
+            Dim loArgs As New GridViewClipboardEventArgs()
             RaiseEvent Pasting(Me, loArgs)
             If Not loArgs.Cancel Then SetCellValueByUser(Clipboard.GetText())
         End Sub
@@ -1189,7 +1146,7 @@ Namespace Telerik.WinControls.UI
                 loMenu.Items.Add(New RadMenuSeparatorItem())
                 AddMenuItem(loMenu, RadGridLocalizationProvider.DeleteRowMenuItem, True, Sub() DeleteSelectedRows())
             End If
-            Dim loArgs As New ContextMenuOpeningEventArgs(loMenu, poCell)
+            Dim loArgs As New ContextMenuOpeningEventArgs(loMenu)
             RaiseEvent ContextMenuOpening(Me, loArgs)
             If loArgs.Cancel OrElse loArgs.ContextMenu Is Nothing Then
                 loMenu.Dispose()
@@ -1376,6 +1333,9 @@ Namespace Telerik.WinControls.UI
                 loHeader.Children.Add(loCell)
                 liX += _ColumnWidths(loColumn)
             Next
+            For Each loCell As GridCellElement In loHeader.Children.OfType(Of GridCellElement)().ToList()
+                RaiseEvent ViewCellFormatting(Me, New CellFormattingEventArgs(loCell))
+            Next
             loElements.Add(loHeader)
             Dim liY As Integer = liRowHeight
             If llNewRow Then
@@ -1545,10 +1505,15 @@ Namespace Telerik.WinControls.UI
             Return MyBase.IsInputKey(keyData)
         End Function
 
-        ''' <summary>Raises KeyDown, then hands the key to GridBehavior.</summary>
+        ''' <summary>Raises KeyDown, then hands the key to GridBehavior; a Tab it does not take moves the focus on.</summary>
         Protected Overrides Sub OnKeyDown(e As KeyEventArgs)
             MyBase.OnKeyDown(e)
-            If Not e.Handled AndAlso _Behavior IsNot Nothing AndAlso _Behavior.ProcessKey(e) Then e.Handled = True
+            If e.Handled OrElse _Behavior Is Nothing Then Return
+            If _Behavior.ProcessKey(e) Then
+                e.Handled = True
+            ElseIf e.KeyCode = Keys.Tab AndAlso Parent IsNot Nothing Then
+                Parent.SelectNextControl(Me, Not e.Shift, True, True, True)
+            End If
         End Sub
 
         ''' <summary>A typed character opens the editor (BeginEditOnKeystroke modes) and goes into its text box.</summary>

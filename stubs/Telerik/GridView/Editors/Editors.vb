@@ -368,12 +368,6 @@ Namespace Telerik.WinControls.UI
                 Return _GridViewElement
             End Get
         End Property
-
-        Public ReadOnly Property ActiveEditor As IInputEditor
-            Get
-                Return _GridViewElement._Grid.ActiveEditor
-            End Get
-        End Property
     End Class
 
     ''' <summary>The popup of a multi-column combo box: a grid of the choices (EditorControl).</summary>

@@ -438,8 +438,6 @@ Namespace Telerik.WinControls.UI
 
     Public Class GridViewMaskBoxColumn
         Inherits GridViewDataColumn
-
-        Public Property Mask As String = ""
     End Class
 
     Public Class GridViewCalculatorColumn

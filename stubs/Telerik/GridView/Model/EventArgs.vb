@@ -18,18 +18,6 @@ Namespace Telerik.WinControls.UI
         Public ReadOnly Property Row As GridViewRowInfo
         Public ReadOnly Property Column As GridViewColumn
         Public ReadOnly Property ActiveEditor As IInputEditor
-
-        Public ReadOnly Property ColumnIndex As Integer
-            Get
-                Return If(Column Is Nothing, -1, Column.Index)
-            End Get
-        End Property
-
-        Public ReadOnly Property RowIndex As Integer
-            Get
-                Return If(Row Is Nothing, -1, Row.Index)
-            End Get
-        End Property
     End Class
 
     Public Class GridViewCellCancelEventArgs
@@ -48,12 +36,6 @@ Namespace Telerik.WinControls.UI
         Public ReadOnly Property ColumnIndex As Integer
             Get
                 Return If(Column Is Nothing, -1, Column.Index)
-            End Get
-        End Property
-
-        Public ReadOnly Property RowIndex As Integer
-            Get
-                Return If(Row Is Nothing, -1, Row.Index)
             End Get
         End Property
     End Class
@@ -137,16 +119,9 @@ Namespace Telerik.WinControls.UI
         Public Property ThrowException As Boolean
     End Class
 
+    ''' <summary>Text is about to be pasted into the current cell; Cancel refuses it.</summary>
     Public Class GridViewClipboardEventArgs
         Inherits CancelEventArgs
-
-        Public Sub New(pcFormat As String, poDataObject As IDataObject)
-            Format = pcFormat
-            DataObject = poDataObject
-        End Sub
-
-        Public ReadOnly Property Format As String
-        Public ReadOnly Property DataObject As IDataObject
     End Class
 #End Region
 
@@ -231,12 +206,6 @@ Namespace Telerik.WinControls.UI
     ''' <summary>The grid showed its data source's rows again (after a bind or a reset of the list).</summary>
     Public Class GridViewBindingCompleteEventArgs
         Inherits EventArgs
-
-        Public Sub New(peListChangedType As ListChangedType)
-            ListChangedType = peListChangedType
-        End Sub
-
-        Public ReadOnly Property ListChangedType As ListChangedType
     End Class
 
     Public Class GridViewCollectionChangedEventArgs
@@ -263,14 +232,11 @@ Namespace Telerik.WinControls.UI
     Public Class ContextMenuOpeningEventArgs
         Inherits CancelEventArgs
 
-        Public Sub New(poContextMenu As RadDropDownMenu, poProvider As Object)
+        Public Sub New(poContextMenu As RadDropDownMenu)
             ContextMenu = poContextMenu
-            ContextMenuProvider = poProvider
         End Sub
 
         Public Property ContextMenu As RadDropDownMenu
-        ''' <summary>The element the menu was opened on (a cell element).</summary>
-        Public ReadOnly Property ContextMenuProvider As Object
     End Class
 #End Region
 

@@ -118,15 +118,10 @@ Namespace Telerik.WinControls.UI
 
         ''' <summary>Binding to a data source adds a column for each item property no column shows yet.</summary>
         Public Property AutoGenerateColumns As Boolean = True
-        Public Property AllowRowReorder As Boolean
+        ''' <summary>Kept as set: there is no grouping or filtering here.</summary>
         Public Property EnableGrouping As Boolean = True
-        Public Property EnableCustomGrouping As Boolean
-        Public Property EnableFiltering As Boolean
-        Public Property EnableSorting As Boolean = True
-        Public Property EnableCustomSorting As Boolean
         Public Property ShowFilteringRow As Boolean = True
         Public Property ShowHeaderCellButtons As Boolean
-        Public Property ShowGroupedColumns As Boolean
 
         Public Overridable Sub BeginInit() Implements ISupportInitialize.BeginInit
         End Sub
@@ -236,13 +231,6 @@ Namespace Telerik.WinControls.UI
 
     ''' <summary>Links a child template to its parent by column names.</summary>
     Public Class GridViewRelation
-        Public Sub New()
-        End Sub
-
-        Public Sub New(poParentTemplate As GridViewTemplate)
-            ParentTemplate = poParentTemplate
-        End Sub
-
         Public Property RelationName As String
         Public Property ParentTemplate As GridViewTemplate
         Public Property ChildTemplate As GridViewTemplate
@@ -260,31 +248,17 @@ Namespace Telerik.WinControls.UI
         End Sub
     End Class
 
-    ''' <summary>The grid's view of its master template: the rows it shows and its new row.</summary>
+    ''' <summary>The grid's view of its master template: its new row.</summary>
     Public Class GridViewInfo
-        Private ReadOnly _ViewTemplate As GridViewTemplate
         Private ReadOnly _TableAddNewRow As GridViewNewRowInfo
 
         Friend Sub New(poViewTemplate As GridViewTemplate)
-            _ViewTemplate = poViewTemplate
             _TableAddNewRow = New GridViewNewRowInfo(poViewTemplate)
         End Sub
-
-        Public ReadOnly Property ViewTemplate As GridViewTemplate
-            Get
-                Return _ViewTemplate
-            End Get
-        End Property
 
         Public ReadOnly Property TableAddNewRow As GridViewNewRowInfo
             Get
                 Return _TableAddNewRow
-            End Get
-        End Property
-
-        Public ReadOnly Property Rows As GridViewRowCollection
-            Get
-                Return _ViewTemplate.Rows
             End Get
         End Property
     End Class

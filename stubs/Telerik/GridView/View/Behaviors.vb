@@ -37,12 +37,6 @@ Namespace Telerik.WinControls.UI
             End Get
         End Property
 
-        Public ReadOnly Property GridViewElement As RadGridViewElement
-            Get
-                Return _GridViewElement
-            End Get
-        End Property
-
         Public Sub RegisterBehavior(poRowType As Type, poBehavior As IGridBehavior)
             _RowBehaviors(poRowType) = poBehavior
             If _GridViewElement IsNot Nothing Then poBehavior.Initialize(_GridViewElement)
@@ -335,11 +329,6 @@ Namespace Telerik.WinControls.UI
 
         Public Function IsLastRow(poRow As GridViewRowInfo) As Boolean
             Return _Grid.ChildRows.Count > 0 AndAlso _Grid.ChildRows(_Grid.ChildRows.Count - 1) Is poRow
-        End Function
-
-        Public Function IsFirstColumn(poColumn As GridViewColumn) As Boolean
-            Dim loColumns As List(Of GridViewDataColumn) = VisibleColumns()
-            Return loColumns.Count > 0 AndAlso loColumns(0) Is poColumn
         End Function
 
         Public Function IsLastColumn(poColumn As GridViewColumn) As Boolean

@@ -1,5 +1,5 @@
 Imports CrystalDecisions.CrystalReports.Engine
-Partial Class R_CrystalButton
+Partial Public Class R_CrystalButton
     Inherits R_RadButton
 
     Private _CrystalOption As R_CrystalOption

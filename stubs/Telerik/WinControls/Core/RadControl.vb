@@ -147,8 +147,8 @@ Namespace Telerik.WinControls
     ''' Base of the controls: a WinForms ScrollableControl with an element tree (RootElement) that it lays out,
     ''' paints and feeds with the mouse. Derived controls show their state through a WinForms child control
     ''' (added directly or carried by a RadHostItem) and keep it readable through their own properties.
-    ''' Initialized is raised at the end of every BeginInit/EndInit pair, or when the control is created if it
-    ''' never went through one.
+    ''' Initialized is raised at the end of every BeginInit/EndInit pair (a control made in code without one does not
+    ''' raise it, so what the code sets on it stays).
     ''' </summary>
     Public Class RadControl
         Inherits ScrollableControl
@@ -157,7 +157,6 @@ Namespace Telerik.WinControls
         Private ReadOnly _ElementTree As RadElementTree
         Private _ThemeClassName As String
         Private _InitCount As Integer
-        Private _InitializedRaised As Boolean
 
         Public Event Initialized As EventHandler Implements ISupportInitializeNotification.Initialized
 
@@ -214,14 +213,9 @@ Namespace Telerik.WinControls
         End Sub
 
         Protected Overridable Sub OnInitialized(e As EventArgs)
-            _InitializedRaised = True
             RaiseEvent Initialized(Me, e)
         End Sub
 
-        Protected Overrides Sub OnCreateControl()
-            MyBase.OnCreateControl()
-            If Not _InitializedRaised AndAlso _InitCount = 0 Then OnInitialized(EventArgs.Empty)
-        End Sub
 #End Region
 
 #Region "Element tree"

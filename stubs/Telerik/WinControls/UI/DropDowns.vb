@@ -520,6 +520,8 @@ Namespace Telerik.WinControls.UI
                 _SelectedItem = value
                 If value IsNot Nothing Then value.SetSelectedFlag(True)
                 If Not _KeepText Then ShowSelection()
+                Dim loBindingSource As BindingSource = TryCast(_DataSource, BindingSource)
+                If loBindingSource IsNot Nothing AndAlso SelectedIndex >= 0 AndAlso SelectedIndex < loBindingSource.Count Then loBindingSource.Position = SelectedIndex
                 RaiseEvent SelectedIndexChanged(Me, New PositionChangedEventArgs(SelectedIndex))
             End Set
         End Property

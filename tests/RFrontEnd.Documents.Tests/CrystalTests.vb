@@ -1,4 +1,3 @@
-Imports System.Drawing.Printing
 Imports System.IO
 Imports CrystalDecisions.CrystalReports.Engine
 Imports R_FrontEnd
@@ -60,8 +59,8 @@ Public Class CrystalTests
     End Sub
 
     ''' <summary>
-    ''' The user picks Printer in the option box and clicks the button. With no printer installed (as here) the
-    ''' printing system refuses and the screen shows that error.
+    ''' The user picks Printer in the option box and clicks the button: the report goes to the printer (tests/run
+    ''' starts a print server with one printer) and no error is shown.
     ''' </summary>
     <Fact>
     Public Sub Print_PrintsOnThePrinterChosen()
@@ -71,11 +70,7 @@ Public Class CrystalTests
                                       _Controls(poOption).OfType(Of R_CrystalButton).Single.PerformClick()
                                   End Sub)
 
-        If PrinterSettings.InstalledPrinters.Count = 0 Then
-            Assert.Equal("R_ErrorForm: Close | Error | No printers are installed.", loShown.Single)
-        Else
-            Assert.Empty(loShown)
-        End If
+        Assert.Empty(loShown)
     End Sub
 #End Region
 

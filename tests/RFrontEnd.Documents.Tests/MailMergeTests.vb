@@ -1,4 +1,3 @@
-Imports System.Drawing.Printing
 Imports System.IO
 Imports System.IO.Compression
 Imports R_FrontEnd
@@ -32,19 +31,15 @@ Public Class MailMergeTests
     End Sub
 
     ''' <summary>
-    ''' The print dialog opens and the user prints. With no printer installed (as here) the printing system then
-    ''' refuses and the screen shows that error.
+    ''' The print dialog opens and the user prints: the letters go to the printer (tests/run starts a print server
+    ''' with one printer) and no error follows.
     ''' </summary>
     <Fact>
     Public Sub Print_PrintsTheMergedLetters()
         Dim loShown = Ui.OnScreen(Function() _MailMerge(New R_MailMergeButton With {.R_MailMergeOutput = R_eMailMergeOutputOption.Print}), Sub(poButton) poButton.PerformClick())
 
         Assert.Contains("Number of &copies:", loShown(0))
-        If PrinterSettings.InstalledPrinters.Count = 0 Then
-            Assert.Equal("R_ErrorForm: Close | Error | No printers are installed.", loShown(1))
-        Else
-            Assert.Single(loShown)
-        End If
+        Assert.Single(loShown)
     End Sub
 #End Region
 

@@ -59,6 +59,7 @@ Public Class R_Print
                     loDoc = New R_DocumentWindow()
                     loDoc.Name = "DockWindow" + lctitle.Trim()
                     loDoc.Text = lctitle
+                    loDoc.R_Form = loFormTarget
                     loDoc.CloseAction = Telerik.WinControls.UI.Docking.DockWindowCloseAction.Hide
                     loFormTarget.Owner = Me.FindForm
                     loFormTarget.FormBorderStyle = FormBorderStyle.None

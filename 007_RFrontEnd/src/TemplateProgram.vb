@@ -12,4 +12,21 @@ Public Class TemplateProgram
         RadDockTemplate.Dock = DockStyle.Fill
         Me.Controls.Add(RadDockTemplate)
     End Sub
+
+    ''' <summary>
+    ''' Name of the window of the program's form that a closing detail, view or other child returned to (set by
+    ''' R_FormBase when the child closes).
+    ''' </summary>
+    Public Property R_FormParent As String
+
+    ''' <summary>
+    ''' Closing a tab of the program closes its form first (R_FormBase.R_Closing: confirmation while editing,
+    ''' unlocking, return to the owner); a form that cancels keeps its tab.
+    ''' </summary>
+    Private Sub RadDockTemplate_DockWindowClosing(sender As Object, e As Telerik.WinControls.UI.Docking.DockWindowCancelEventArgs) Handles RadDockTemplate.DockWindowClosing
+        Dim loWindow As R_DocumentWindow = TryCast(e.DockWindow, R_DocumentWindow)
+        If loWindow IsNot Nothing AndAlso loWindow.R_Form IsNot Nothing Then
+            loWindow.R_Form.R_Closing(e)
+        End If
+    End Sub
 End Class

@@ -88,6 +88,13 @@ Namespace Telerik.WinControls.UI.Docking
             End Get
         End Property
 
+        ''' <summary>Not empty: a form shown in a window that is not docked yet must not be of size zero (Mono loops then).</summary>
+        Protected Overrides ReadOnly Property DefaultSize As Size
+            Get
+                Return New Size(200, 200)
+            End Get
+        End Property
+
         Friend Sub SetDockState(peState As DockState)
             _DockState = peState
             If TabStrip IsNot Nothing Then TabStrip.RefreshTabs()

@@ -108,7 +108,7 @@ Namespace Telerik.WinControls.UI
     Public Class RadListView
         Inherits RadControl
 
-        Private ReadOnly _ListView As New ListView With {.Dock = DockStyle.Fill, .View = View.Details, .FullRowSelect = True, .HideSelection = False}
+        Private ReadOnly _ListView As New ListView With {.Dock = DockStyle.Fill, .View = View.Details, .FullRowSelect = True, .HideSelection = False, .MultiSelect = False}
         Private ReadOnly _ListViewElement As New RadListViewElement()
         Private _DataSource As Object
         Private _BindingList As IBindingList

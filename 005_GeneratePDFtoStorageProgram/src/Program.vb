@@ -176,6 +176,7 @@ Module GeneratePDFtoStorageProgram
         Dim data1 As New List(Of SubEngineResultDTO)
         data1 = _goSubReportList1
         result.Add("BPR00100FOWorkingPermitSubReport.rpt", data1)
+        result.Add("BPR00100FOGoodsPermitSubReport.rpt", data1)
 
         Dim data2 As New List(Of SubEngineResultDTO)
         data2 = _goSubReportList2

@@ -44,12 +44,15 @@ Public Class GeneratePDFtoStorageProgramTests
         Exec("INSERT INTO BPT_TRANSACTION_WORKLIST (CPROPERTY_ID, CTRANSACTION_CODE, CREFERENCE_NO, ISEQ_NO, CWORK_ITEM_LIST) VALUES ('P01', '110010', 'A-0001', 1, 'Ceiling')")
         Exec("INSERT INTO BPT_TRANSACTION_APPROVAL (CPROPERTY_ID, CTRANSACTION_CODE, CREFERENCE_NO, ISEQ_NO, CAPPROVER_NAME) VALUES ('P01', '110010', 'A-0001', 1, 'Bob')")
         Exec(String.Format(C_EFORM, "110040", "A-0002", "'U01'"))
+        Exec(String.Format(C_EFORM, "110020", "A-0003", "'U01'"))
+        Exec("INSERT INTO BPT_TRANSACTION_WORKLIST (CPROPERTY_ID, CTRANSACTION_CODE, CREFERENCE_NO, ISEQ_NO, CWORK_ITEM_LIST, IQTY, CDESCRIPTION) VALUES ('P01', '110020', 'A-0003', 1, 'Chair', 4, 'Oak chairs')")
 
         Dim laLines As String() = RunMain()
 
-        Assert.Equal({PdfName("A-0001"), PdfName("A-0002")}, laLines.Select(Function(x) Path.GetFileName(x)))
+        Assert.Equal({PdfName("A-0001"), PdfName("A-0002"), PdfName("A-0003")}, laLines.Select(Function(x) Path.GetFileName(x)))
         Assert.All({"(Fit-Out Working Permit)", "(H_eReferenceNo: Reference No.)", "(A-0001)", "(Ceiling)", "(Bob)"}, Sub(x) Assert.Contains(x, PdfText(laLines(0))))
         Assert.All({"(Overtime Request)", "(H_Zone: Zone)", "(A-0002)"}, Sub(x) Assert.Contains(x, PdfText(laLines(1))))
+        Assert.All({"(Fit-Out Goods Permit)", "(H_QTY: Qty)", "(Chair)", "(4)", "(Oak chairs)"}, Sub(x) Assert.Contains(x, PdfText(laLines(2))))
         For i As Integer = 0 To 1
             Dim loFile As StoredFile = Query(Of StoredFile)("SELECT S.CDATA_TYPE, S.CKEY02, S.OFILE FROM R_STORAGE S INNER JOIN BPT_TRANSACTION_HD H ON H.CSTORAGE_ID = S.CSTORAGE_ID WHERE H.CREFERENCE_NO = 'A-000" & (i + 1) & "'").Single()
             Assert.Equal({"BPT_TRANSACTION_HD", "A-000" & (i + 1)}, {loFile.CDATA_TYPE, loFile.CKEY02})

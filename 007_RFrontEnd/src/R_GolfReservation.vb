@@ -557,34 +557,41 @@ Public Class R_GolfReservation
 
                 _GlobalGolfVariable.R_BlockSelectedGolfFlights.Clear()
 
-            ' The half-day, full-day and free-block cases pass _CellParameters itself, which is
-            ' cleared at the end of this method. A handler that keeps it past the call must copy
-            ' it.
+            ' The half-day, full-day and free-block cases, like the regular ones, pass copies of the
+            ' selected cells carrying the hole count each case sets.
             Case eMenuId.NewHalfDayMorning
+                Dim loCellParams As New List(Of R_CellParameter)
                 For Each lrCellParam As R_CellParameter In _CellParameters
                     'This part  is temporary, based on meeting tanggal 6 sep 2010
                     lrCellParam.NumberOfHoles = eNumberOfHoles.Holes_18
+                    loCellParams.Add(lrCellParam)
                 Next
-                RaiseEvent R_ReservationMenuClick(eMenuId.NewHalfDayMorning, _CellParameters)
+                RaiseEvent R_ReservationMenuClick(eMenuId.NewHalfDayMorning, loCellParams)
             Case eMenuId.NewHalfDayAfternoon
+                Dim loCellParams As New List(Of R_CellParameter)
                 For Each lrCellParam As R_CellParameter In _CellParameters
                     'This part  is temporary, based on meeting tanggal 6 sep 2010
                     lrCellParam.NumberOfHoles = eNumberOfHoles.Holes_18
+                    loCellParams.Add(lrCellParam)
                 Next
-                RaiseEvent R_ReservationMenuClick(eMenuId.NewHalfDayAfternoon, _CellParameters)
+                RaiseEvent R_ReservationMenuClick(eMenuId.NewHalfDayAfternoon, loCellParams)
             Case eMenuId.NewHalfDayNight
+                Dim loCellParams As New List(Of R_CellParameter)
                 For Each lrCellParam As R_CellParameter In _CellParameters
                     'This part  is temporary, based on meeting tanggal 6 sep 2010
                     lrCellParam.NumberOfHoles = eNumberOfHoles.Holes_18
+                    loCellParams.Add(lrCellParam)
                 Next
-                RaiseEvent R_ReservationMenuClick(eMenuId.NewHalfDayNight, _CellParameters)
+                RaiseEvent R_ReservationMenuClick(eMenuId.NewHalfDayNight, loCellParams)
             Case eMenuId.NewFullDay
+                Dim loCellParams As New List(Of R_CellParameter)
                 For Each lrCellParam As R_CellParameter In _CellParameters
                     'This part  is temporary, based on meeting tanggal 6 sep 2010
 
                     lrCellParam.NumberOfHoles = eNumberOfHoles.Holes_18
+                    loCellParams.Add(lrCellParam)
                 Next
-                RaiseEvent R_ReservationMenuClick(eMenuId.NewFullDay, _CellParameters)
+                RaiseEvent R_ReservationMenuClick(eMenuId.NewFullDay, loCellParams)
 
             Case eMenuId.NewRegularReservation9, eMenuId.WalkInGuest9
                 Dim loCellParams As New List(Of R_CellParameter)
@@ -602,26 +609,34 @@ Public Class R_GolfReservation
                 _GlobalGolfVariable.R_BlockSelectedGolfFlights.Clear()
 
             Case eMenuId.NewHalfDayMorning9
+                Dim loCellParams As New List(Of R_CellParameter)
                 For Each lrCellParam As R_CellParameter In _CellParameters
                     lrCellParam.NumberOfHoles = eNumberOfHoles.Holes_9
+                    loCellParams.Add(lrCellParam)
                 Next
-                RaiseEvent R_ReservationMenuClick(eMenuId.NewHalfDayMorning9, _CellParameters)
+                RaiseEvent R_ReservationMenuClick(eMenuId.NewHalfDayMorning9, loCellParams)
             Case eMenuId.NewHalfDayAfternoon9
+                Dim loCellParams As New List(Of R_CellParameter)
                 For Each lrCellParam As R_CellParameter In _CellParameters
                     lrCellParam.NumberOfHoles = eNumberOfHoles.Holes_9
+                    loCellParams.Add(lrCellParam)
                 Next
-                RaiseEvent R_ReservationMenuClick(eMenuId.NewHalfDayAfternoon9, _CellParameters)
+                RaiseEvent R_ReservationMenuClick(eMenuId.NewHalfDayAfternoon9, loCellParams)
             Case eMenuId.NewHalfDayNight9
+                Dim loCellParams As New List(Of R_CellParameter)
                 For Each lrCellParam As R_CellParameter In _CellParameters
                     lrCellParam.NumberOfHoles = eNumberOfHoles.Holes_9
+                    loCellParams.Add(lrCellParam)
                 Next
-                RaiseEvent R_ReservationMenuClick(eMenuId.NewHalfDayNight9, _CellParameters)
+                RaiseEvent R_ReservationMenuClick(eMenuId.NewHalfDayNight9, loCellParams)
 
             Case eMenuId.NewFreeBlock
+                Dim loCellParams As New List(Of R_CellParameter)
                 For Each lrCellParam As R_CellParameter In _CellParameters
                     lrCellParam.NumberOfHoles = eNumberOfHoles.Holes_18
+                    loCellParams.Add(lrCellParam)
                 Next
-                RaiseEvent R_ReservationMenuClick(eMenuId.NewFreeBlock, _CellParameters)
+                RaiseEvent R_ReservationMenuClick(eMenuId.NewFreeBlock, loCellParams)
 #Region "Refresh all"
             Case eMenuId.RefreshAll
                 RaiseEvent R_RefreshMenuClick(eMenuId.RefreshAll, _RefreshParameter)

@@ -74,6 +74,8 @@ Public Class GolfReservationTests
                    ' Right click on an empty cell, then on a booked player: each opens the board's menu with what it allows.
                    Assert.Equal("NewRegularReservation NewHalfDayMorning NewRegularReservation9 NewHalfDayMorning9 RefreshAll",
                                 _Menu(Ui.Find(Of R_SelectedPanel)(_Flight("07:10", 2), "PnlSlot1"), "MouseClick", eMenuId.NewRegularReservation9))
+                   _Menu(Ui.Find(Of R_SelectedPanel)(_Flight("07:00", 2), "PnlSlot1"), "MouseClick", eMenuId.NewHalfDayMorning9)
+                   _Menu(Ui.Find(Of R_SelectedPanel)(_Flight("07:10", 2), "PnlSlot1"), "MouseClick", eMenuId.NewHalfDayMorning)
                    Assert.Equal("ShowReservation ShowPlayer MoveFlight MovePlayer RefreshAll",
                                 _Menu(Ui.Find(Of Control)(_Flight("07:00", 1).R_GetSlotAt(2), "R_TransparentPanel1"), "MouseDown", eMenuId.ShowPlayer))
 
@@ -91,7 +93,7 @@ Public Class GolfReservationTests
                    _Drop(_Flight("07:00", 1), _Flight("07:10", 1))
 
                    Assert.Equal("Choose 0 to 2 players of course 1, tee time 07:10, to swap back.", lcCaption)
-                   Assert.Equal({"NewRegularReservation9 07:10/2/9", "ShowPlayer 07:00/1 R1-2", "Swap [R2-1,R2-2] > 07:00/2 []", "Swap [R1-1] > 07:10/1 [R2-2]"}, _oEvents)
+                   Assert.Equal({"NewRegularReservation9 07:10/2/9", "NewHalfDayMorning9 07:00/2/9", "NewHalfDayMorning 07:10/2/18", "ShowPlayer 07:00/1 R1-2", "Swap [R2-1,R2-2] > 07:00/2 []", "Swap [R1-1] > 07:10/1 [R2-2]"}, _oEvents)
                    _oBoard.FindForm().Dispose()
                End Sub)
     End Sub

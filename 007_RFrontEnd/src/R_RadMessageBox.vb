@@ -25,8 +25,8 @@ Public Class R_RadMessageBox
         End Select
 
         Using loForm As New Telerik.WinControls.UI.RadForm
-            Dim loLabel As New Label With {.Text = pcText, .AutoSize = True, .MaximumSize = New Size(400, 0), .Padding = New Padding(12), .Dock = DockStyle.Fill}
-            Dim loPanel As New FlowLayoutPanel With {.FlowDirection = FlowDirection.RightToLeft, .AutoSize = True, .Dock = DockStyle.Bottom}
+            Dim loLabel As New Label With {.Text = pcText, .MaximumSize = New Size(400, 0), .Padding = New Padding(12), .Dock = DockStyle.Fill}
+            Dim loPanel As New FlowLayoutPanel With {.FlowDirection = FlowDirection.RightToLeft, .Dock = DockStyle.Bottom}
             For Each leResult In loButtons.Reverse()
                 Dim lcText As String = LocalizationProvider(Of RadMessageLocalizationProvider).CurrentProvider.GetLocalizedString(leResult.ToString())
                 loPanel.Controls.Add(New Button With {.Text = If(String.IsNullOrEmpty(lcText), leResult.ToString(), lcText), .DialogResult = leResult})
@@ -37,11 +37,15 @@ Public Class R_RadMessageBox
                 .StartPosition = FormStartPosition.CenterParent
                 .MinimizeBox = False
                 .MaximizeBox = False
-                .AutoSize = True
-                .AutoSizeMode = AutoSizeMode.GrowAndShrink
+                ' Sized from the text and the button row: Mono does not apply AutoSize to a form.
+                Dim loText As Size = TextRenderer.MeasureText(pcText, loLabel.Font, New Size(400 - loLabel.Padding.Horizontal, 0), TextFormatFlags.WordBreak) + loLabel.Padding.Size
+                Dim loRow As Size = loPanel.GetPreferredSize(Size.Empty)
+                loPanel.Height = loRow.Height
+                .ClientSize = New Size(Math.Max(loText.Width, loRow.Width), loText.Height + loRow.Height)
                 .Controls.Add(loLabel)
                 .Controls.Add(loPanel)
                 .AcceptButton = CType(loPanel.Controls(loPanel.Controls.Count - 1), Button)
+                .CancelButton = loPanel.Controls.OfType(Of Button)().FirstOrDefault(Function(x) x.DialogResult = DialogResult.Cancel)
             End With
             Return loForm.ShowDialog()
         End Using

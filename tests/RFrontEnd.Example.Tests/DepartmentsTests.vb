@@ -168,24 +168,36 @@ Public Class DepartmentsTests
     End Sub
 
     <Fact>
-    Public Sub FormBase_ClosingWhileEditingAsksFirst()
+    Public Sub FormBase_ClosingTheTabWhileEditingAsksFirst()
         Dim loForm As GSM00500Form = OpenDepartments()
         Dim loTab As Telerik.WinControls.UI.Docking.DockWindow = Ui(Function() Main.dockMain.DockWindows("DockWindowParentGSM00500Departments"))
+        Dim lcLocks As String = "SELECT COUNT(*) FROM R_RECORD_LOCK WHERE CKEY_VALUE = 'C01|ACC|'"
+        Ui(Sub()
+               SelectRow(loForm.gridDept, "ACC")
+               loForm.btnEdit.PerformClick()
+           End Sub)
+        Assert.Equal(1, Query(Of Integer)(lcLocks).Single())
+
         Agree = False
-
+        CloseByTabMenu(loTab)
+        Assert.Equal({"Close GSM00500 - Departments? Changes that are not saved will be lost."}, Shown)
         Ui(Sub()
-               loForm.btnAdd.PerformClick()
-               Main.dockMain.CloseWindow(loTab)
                Assert.Contains(loTab, Main.dockMain.DockWindows)
+               Assert.Equal(R_Conductor.e_Mode.EditMode, loForm.conductorDept.R_Mode)
            End Sub)
-        Assert.Single(Shown)
 
-        Ui(Sub()
-               loForm.btnCancel.PerformClick()
-               Main.dockMain.CloseWindow(loTab)
-               Assert.DoesNotContain(loTab, Main.dockMain.DockWindows)
-           End Sub)
+        Agree = True
+        CloseByTabMenu(loTab)
+        Assert.Single(Shown)
+        Ui(Sub() Assert.DoesNotContain(loTab, Main.dockMain.DockWindows))
+        Assert.Equal(0, Query(Of Integer)(lcLocks).Single())
+
+        ' A tab that is not editing closes without asking.
+        OpenDepartments()
+        loTab = Ui(Function() Main.dockMain.DockWindows("DockWindowParentGSM00500Departments"))
+        CloseByTabMenu(loTab)
         Assert.Empty(Shown)
+        Ui(Sub() Assert.DoesNotContain(loTab, Main.dockMain.DockWindows))
     End Sub
 
 End Class

@@ -12,13 +12,17 @@ Imports Xunit
 ''' <summary>
 ''' The example program on its own UI thread, started once per run on a new database (Program.R_Start, then the
 ''' host form). Tests run their steps on that thread (Ui); the modal dialogs a step opens are answered there by a
-''' timer, which records what they showed (Shown) and answers message boxes as Agree says.
+''' timer, which records what they showed (Shown) and answers message boxes as Agree says: with their Yes or OK
+''' button, else with Escape where the box has a Cancel button, else with its No button.
 ''' </summary>
 Public Module ExampleUi
 
     Private _oMain As MainForm
     Private _oTimer As Windows.Forms.Timer
-    ''' <summary>What the dialogs of the last step showed: "ErrNo ErrDescp" per error of an R_ErrorForm, a message box's text.</summary>
+    ''' <summary>
+    ''' What the dialogs of the last step showed: "ErrNo ErrDescp" per error of an R_ErrorForm, a message box's text
+    ''' and "Hidden: " and the text of each of its buttons that lies outside the box or over the text.
+    ''' </summary>
     Public ReadOnly Shown As New List(Of String)
     ''' <summary>The button a message box gets: Yes or OK, else No or Cancel (set again by OpenDepartments).</summary>
     Public Agree As Boolean = True
@@ -116,15 +120,46 @@ Public Module ExampleUi
         End Using
     End Function
 
+    Private Declare Function XOpenDisplay Lib "libX11.so.6" (pcName As IntPtr) As IntPtr
+    Private Declare Function XFlush Lib "libX11.so.6" (poDisplay As IntPtr) As Integer
+    Private Declare Function XTestFakeMotionEvent Lib "libXtst.so.6" (poDisplay As IntPtr, piScreen As Integer, piX As Integer, piY As Integer, pnDelay As ULong) As Integer
+    Private Declare Function XTestFakeButtonEvent Lib "libXtst.so.6" (poDisplay As IntPtr, piButton As UInteger, piPress As Integer, pnDelay As ULong) As Integer
+    Private ReadOnly _oDisplay As IntPtr = XOpenDisplay(IntPtr.Zero)
+
+    ''' <summary>Right-clicks the tab of poWindow with the pointer, as a user does, and chooses Close in the menu it opens.</summary>
+    Public Sub CloseByTabMenu(ByVal poWindow As Telerik.WinControls.UI.Docking.DockWindow)
+        Dim loTabs As TabControl = Ui(Function() Find(Of TabControl)(poWindow.TabStrip))
+        Dim loPoint As Point = Ui(Function()
+                                      Dim loTab As Rectangle = loTabs.GetTabRect(loTabs.TabPages.Cast(Of TabPage)().ToList().FindIndex(Function(x) x.Tag Is poWindow))
+                                      Return loTabs.PointToScreen(New Point(loTab.X + loTab.Width \ 2, loTab.Y + loTab.Height \ 2))
+                                  End Function)
+        XTestFakeMotionEvent(_oDisplay, -1, loPoint.X, loPoint.Y, 0)
+        XTestFakeButtonEvent(_oDisplay, 3, 1, 0)
+        XTestFakeButtonEvent(_oDisplay, 3, 0, 0)
+        XFlush(_oDisplay)
+        WaitFor(Function() loTabs.ContextMenuStrip.Visible)
+        Ui(Sub() loTabs.ContextMenuStrip.Items.Cast(Of ToolStripItem)().Single(Function(x) x.Text = "Close").PerformClick())
+    End Sub
+
     Private Sub AnswerDialogs(sender As Object, e As EventArgs)
         For Each loForm As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
             If TypeOf loForm Is R_ErrorForm Then
                 Shown.AddRange(CType(DirectCast(loForm, R_FormBase).R_FormParameter, List(Of R_Error)).Select(Function(x) x.ErrNo & " " & x.ErrDescp))
                 loForm.Close()
             ElseIf loForm.Controls.OfType(Of Label)().Any() Then
-                Shown.Add(loForm.Controls.OfType(Of Label)().First().Text)
-                Find(Of FlowLayoutPanel)(loForm).Controls.OfType(Of Button)().
-                    First(Function(x) (x.DialogResult = DialogResult.Yes OrElse x.DialogResult = DialogResult.OK) = Agree).PerformClick()
+                Dim loText As Label = loForm.Controls.OfType(Of Label)().First()
+                Dim loButtons As List(Of Button) = Find(Of FlowLayoutPanel)(loForm).Controls.OfType(Of Button)().ToList()
+                Shown.Add(loText.Text)
+                For Each loButton As Button In loButtons
+                    Dim loBounds As Rectangle = loForm.RectangleToClient(loButton.RectangleToScreen(loButton.ClientRectangle))
+                    If Not loForm.ClientRectangle.Contains(loBounds) OrElse loBounds.IntersectsWith(loText.Bounds) Then Shown.Add("Hidden: " & loButton.Text)
+                Next
+                If Not Agree AndAlso loButtons.Any(Function(x) x.DialogResult = DialogResult.Cancel) Then
+                    Dim loEscape As Message = Message.Create(loForm.Handle, &H100, New IntPtr(Keys.Escape), IntPtr.Zero)
+                    loForm.PreProcessMessage(loEscape)
+                Else
+                    loButtons.First(Function(x) (x.DialogResult = DialogResult.Yes OrElse x.DialogResult = DialogResult.OK) = Agree).PerformClick()
+                End If
             ElseIf OnDialog IsNot Nothing Then
                 Dim loStep As Action(Of Form) = OnDialog
                 OnDialog = Nothing

@@ -167,20 +167,28 @@ Namespace Telerik.WinControls.UI.Docking
     ''' <summary>
     ''' Shows one of its windows (the selected one) under a row of tabs, one tab per window that is not hidden.
     ''' Clicking a tab, or focusing a control inside a window, makes that window the RadDock's active window;
-    ''' the close button at the end of the row closes the selected window through RadDock.CloseWindow.
+    ''' the close button at the end of the row closes the selected window through RadDock.CloseWindow, and so
+    ''' does the Close item of a document tab's right-click menu for that tab's window.
     ''' </summary>
     Public Class DockTabStrip
         Inherits SplitPanel
 
         Private WithEvents _Header As StripHeader
         Private WithEvents _CloseButton As Label
+        Private WithEvents _TabMenu As ContextMenuStrip
         Private _Selected As DockWindow
+        Private _MenuWindow As DockWindow
 
         Public Sub New()
             _Header = New StripHeader()
             _CloseButton = New Label With {.Text = "x", .BorderStyle = BorderStyle.FixedSingle, .TextAlign = ContentAlignment.MiddleCenter}
             Controls.Add(_Header)
             Controls.Add(_CloseButton)
+            If TypeOf Me Is DocumentTabStrip Then
+                _TabMenu = New ContextMenuStrip()
+                _TabMenu.Items.Add("Close", Nothing, AddressOf _TabMenuClose_Click)
+                _Header.ContextMenuStrip = _TabMenu
+            End If
         End Sub
 
         ''' <summary>Kept as set by the designer.</summary>
@@ -297,6 +305,21 @@ Namespace Telerik.WinControls.UI.Docking
         Private Sub _CloseButton_Click(sender As Object, e As EventArgs) Handles _CloseButton.Click
             Dim loDock As RadDock = OwnerDock()
             If loDock IsNot Nothing AndAlso _Selected IsNot Nothing Then loDock.CloseWindow(_Selected)
+        End Sub
+
+        ''' <summary>The menu opens on a tab only, for that tab's window.</summary>
+        Private Sub _TabMenu_Opening(sender As Object, e As CancelEventArgs) Handles _TabMenu.Opening
+            Dim loPoint As Point = _Header.PointToClient(MousePosition)
+            _MenuWindow = Nothing
+            For liIndex As Integer = 0 To _Header.TabCount - 1
+                If _Header.GetTabRect(liIndex).Contains(loPoint) Then _MenuWindow = DirectCast(_Header.TabPages(liIndex).Tag, DockWindow)
+            Next
+            e.Cancel = _MenuWindow Is Nothing
+        End Sub
+
+        Private Sub _TabMenuClose_Click(sender As Object, e As EventArgs)
+            Dim loDock As RadDock = OwnerDock()
+            If loDock IsNot Nothing Then loDock.CloseWindow(_MenuWindow)
         End Sub
     End Class
 

@@ -46,7 +46,7 @@ Public Module Program
             Dim loBinding As New BasicHttpBinding() With {.MaxReceivedMessageSize = Integer.MaxValue}
             If loService.Item4 Then loBinding.TransferMode = TransferMode.Streamed
             Dim loHost As New ServiceHost(loService.Item1, New Uri(pcBaseUrl & loService.Item3))
-            loHost.AddServiceEndpoint(loService.Item2, loBinding, "")
+            loHost.AddServiceEndpoint(loService.Item2, loBinding, "").Behaviors.Add(New R_CloseConnectionBehavior())
             loHost.Description.Behaviors.Add(New R_FaultBehavior())
             loHost.Open()
             loHosts.Add(loHost)

@@ -13,8 +13,11 @@ Public Class FormTests
         loError.ErrorDetails.Add(New R_ErrorDetail("D01", "The name is empty."))
         loError.ErrorDetails.Add(New R_ErrorDetail("D02", "The code is too long."))
         loEx.Add(loError)
-        loEx.Add(New InvalidOperationException("The connection was lost."))
+        Dim lcLong As String = "The connection was lost while the customer was being saved. Check the network and the address of the " &
+                               "application server in the configuration, then open the customer again and save it once more."
+        loEx.Add(New InvalidOperationException(lcLong))
         Dim loShown As New List(Of String)
+        Dim loHeights As New List(Of Integer)
 
         Ui.Run(Sub()
                    Using loScreen As New R_FormBase
@@ -25,8 +28,10 @@ Public Class FormTests
                    Sub(x)
                        Dim loGrid As RadGridView = Ui.Find(Of RadGridView)(x, "rgvError")
                        Dim lcDetails As String = loGrid.Relations.Single().ParentColumnNames(0)
+                       loShown.Add(String.Join(" | ", loGrid.Columns.Select(Function(c) c.HeaderText)))
                        For Each loRow As GridViewRowInfo In loGrid.Rows
                            loShown.Add(loRow.Cells("ErrNo").Value & ": " & loRow.Cells("ErrDescp").Value)
+                           loHeights.Add(loGrid.TableElement.GetRowElement(loRow).Bounds.Height)
                            For Each loDetail As R_ErrorDetail In CallByName(loRow.DataBoundItem, lcDetails, CallType.Get)
                                loShown.Add("  " & loDetail.ErrNo & ": " & loDetail.ErrDescp)
                            Next
@@ -34,7 +39,9 @@ Public Class FormTests
                        Ui.Find(Of RadButton)(x, "btnClose").PerformClick()
                    End Sub))
 
-        Assert.Equal({"SAVE01: The customer was not saved.", "  D01: The name is empty.", "  D02: The code is too long.", ": The connection was lost."}, loShown)
+        Assert.Equal({"Error No. | Error Description", "SAVE01: The customer was not saved.", "  D01: The name is empty.", "  D02: The code is too long.", ": " & lcLong}, loShown)
+        ' The long message wraps within the description column and its row grows to show it whole.
+        Assert.True(loHeights(1) > loHeights(0), String.Join(",", loHeights))
     End Sub
 
     Private Shared Function _PopUpScreen(poResults As List(Of String), poPick As PickCustomerForm) As R_FormBase

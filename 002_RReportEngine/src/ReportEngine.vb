@@ -178,7 +178,7 @@ Public Class ReportEngine
                 ' report, Nothing is sent as an empty string.
                 lo_param = poMainReport.ParameterFields(lcColName, pcSubReportName)
                 If Not lo_param Is Nothing Then
-                    poMainReport.SetParameterValue(lcColName, If(loObject Is Nothing, "", loObject))
+                    poMainReport.SetParameterValue(lcColName, If(loObject Is Nothing, "", loObject), pcSubReportName)
                 End If
             Next
         End If

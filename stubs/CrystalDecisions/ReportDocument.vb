@@ -108,6 +108,15 @@ Namespace CrystalDecisions.CrystalReports.Engine
         End Sub
 
         ''' <summary>
+        ''' Sets the parameter field pcName of the sub-report pcSubreportName.
+        ''' </summary>
+        Public Sub SetParameterValue(pcName As String, poValue As Object, pcSubreportName As String)
+            Dim loField As ParameterField = ParameterFields(pcName, pcSubreportName)
+            If loField Is Nothing Then Throw New ArgumentException("Invalid parameter field name '" & pcName & "'.")
+            loField.Value = poValue
+        End Sub
+
+        ''' <summary>
         ''' Clears the parameter values (of the sub-reports too), so they are given again; the data stays bound.
         ''' </summary>
         Public Sub Refresh()

@@ -273,12 +273,12 @@ Public Class GeneratePDFtoStorageCLS
                         ' before the transaction code.
                         lcQuery = String.Format("EXEC RSP_BP_UPDATE_EFORM_STORAGE N'{0}',N'{1}',N'{2}',N'{3}',N'{4}'", EscapeSql(.CPROPERTY_ID), EscapeSql(.CTRANSACTION_CODE), EscapeSql(.CREFERENCE_NO), EscapeSql(loStorageResult.StorageId), EscapeSql(.CUSER_ID))
                         Try
-                            ' A failed update is collected instead of thrown, so Complete below is
-                            ' still reached. The error is raised at ThrowExceptionIfErrors.
+                            ' A failed update is rethrown, so Complete below is skipped and the
+                            ' scope rolls back. The error is raised at ThrowExceptionIfErrors.
                             loDb.SqlExecNonQuery(lcQuery, loConn, False, 0)
 
                         Catch ex As Exception
-                            loEx.Add(ex)
+                            Throw
                         End Try
 
                     Else

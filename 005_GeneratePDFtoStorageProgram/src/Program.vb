@@ -44,9 +44,9 @@ Module GeneratePDFtoStorageProgram
 
                             ' Day and month are zero-padded to two digits and the four-digit year
                             ' follows. For reference "R1" on day 5 of month 3 this gives
-                            ' "EFORM-R1-0503" plus the year. Today is read separately for each
-                            ' part.
-                            FILE_NAME = "EFORM-" + par.CREFERENCE_NO + "-" + String.Format("{0:00}", Today.Day).ToString() + String.Format("{0:00}", Today.Month).ToString() + (Today.Year).ToString()
+                            ' "EFORM-R1-0503" plus the year. Today is read once for all parts.
+                            Dim ldToday As Date = Today
+                            FILE_NAME = "EFORM-" + par.CREFERENCE_NO + "-" + String.Format("{0:00}", ldToday.Day).ToString() + String.Format("{0:00}", ldToday.Month).ToString() + (ldToday.Year).ToString()
                             .ReportOutputPath = Path.Combine(_temporaryFolderPath, FILE_NAME)
                             .SetCulture(GetCulture())
                             ' Both sub-report dictionaries are keyed by sub-report file name. The
@@ -128,6 +128,9 @@ Module GeneratePDFtoStorageProgram
             _goSubReportList1 = loReportList.getSubReport(poParam)
             _goSubReportList2 = loReportList.getSubReport2(poParam)
         Catch ex As Exception
+            _goReportList = New List(Of EngineResultDTO)
+            _goSubReportList1 = New List(Of SubEngineResultDTO)
+            _goSubReportList2 = New List(Of SubEngineResultDTO)
             Logger.Log.Error(ex)
         End Try
 

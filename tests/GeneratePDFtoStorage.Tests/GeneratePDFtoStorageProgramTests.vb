@@ -114,6 +114,25 @@ Public Class GeneratePDFtoStorageProgramTests
         Assert.Equal("", StorageId("E-0001"))
         Assert.NotEqual("", StorageId("E-0002"))
     End Sub
+
+    <Fact>
+    Public Sub FailedFetch_DoesNotPrintThePreviousEForm()
+        Exec(String.Format(C_EFORM, "110040", "G-0001", "'U01'"))
+        Exec("INSERT INTO BPT_TRANSACTION_APPROVAL (CPROPERTY_ID, CTRANSACTION_CODE, CREFERENCE_NO, ISEQ_NO, CAPPROVER_NAME) VALUES ('P01', '110040', 'G-0001', 1, 'Gina')")
+        Exec(String.Format(C_EFORM, "110040", "G-0002", "'U01'"))
+        ' The approval list of the second e-form cannot be read.
+        Exec("CREATE PROCEDURE RSP_BP_GET_EFORM_TRX_APPR_LIST @CPROPERTY_ID VARCHAR(20), @CREFERENCE_NO VARCHAR(30), @CTRANSACTION_CODE VARCHAR(10), @CUSER_ID VARCHAR(20), @CLANG_ID VARCHAR(10) AS BEGIN " &
+             "IF @CREFERENCE_NO = 'G-0002' SELECT CPROPERTY_ID FROM NO_SUCH_TABLE ELSE SELECT CAPPROVER_NAME FROM BPT_TRANSACTION_APPROVAL WHERE CREFERENCE_NO = @CREFERENCE_NO END")
+        Try
+            Dim laLines As String() = RunMain()
+
+            Assert.Contains("(Gina)", PdfText(laLines(0)))
+            Assert.DoesNotContain("(Gina)", PdfText(laLines(1)))
+        Finally
+            Exec(Split(File.ReadAllText(Path.Combine(CStr(ConnectionPart("Schema")), "EFORM.sql")), vbLf & "GO").
+                 Single(Function(x) x.Contains("CREATE PROCEDURE RSP_BP_GET_EFORM_TRX_APPR_LIST")))
+        End Try
+    End Sub
 #End Region
 
 #Region "Helpers"

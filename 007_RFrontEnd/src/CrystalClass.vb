@@ -348,12 +348,12 @@ Public Class CrystalClass
                 Throw New Exception(R_ExternalException.R_GetClassError("EFC007").ErrDescp)
             End If
             With loReport
-                If poData Is Nothing Then
+                If poData Is Nothing AndAlso _eReportMode <> R_eReportMode.DisplayMode Then
                     Throw New Exception(R_ExternalException.R_GetClassError("EFC006").ErrDescp)
                 End If
-                ' With zero rows the data source, parameters and formats are skipped, and the
-                ' report is exported as loaded.
-                If poData.count > 0 Then
+                ' With zero rows only parameters are set; the data source and formats are skipped,
+                ' and the report is exported as loaded. In display mode nothing is applied.
+                If poData IsNot Nothing AndAlso poData.count > 0 Then
                     .SetDataSource(poData)
                     .Refresh()
                     ' Parameters and formats are applied only after the data source is set and the
@@ -361,6 +361,9 @@ Public Class CrystalClass
                     _SetParameterForReport(loReport)
                     _SetParameterForSubReport(loReport)
                     _SettingReportFormat(loReport)
+                ElseIf poData IsNot Nothing Then
+                    _SetParameterForReport(loReport)
+                    _SetParameterForSubReport(loReport)
                 End If
 
                 ' TemporaryPath "C:\Temp" with name "Sales" gives "C:\Temp\Sales.pdf"; an existing
@@ -403,10 +406,10 @@ Public Class CrystalClass
                 IO.Directory.CreateDirectory(lcFolder)
             End If
             With loReport
-                If poData Is Nothing Then
+                If poData Is Nothing AndAlso _eReportMode <> R_eReportMode.DisplayMode Then
                     Throw New Exception(R_ExternalException.R_GetClassError("EFC006").ErrDescp)
                 End If
-                If poData.count > 0 Then
+                If poData IsNot Nothing AndAlso poData.count > 0 Then
                     .SetDataSource(poData)
                     .Refresh()
                     _SetParameterForReport(loReport)
@@ -645,7 +648,8 @@ Public Class CrystalClass
 
     ''' <summary>
     ''' Public entry point. It runs the event sequence, outputs the report, and displays or throws
-    ''' the collected errors. The document is closed and disposed unless the output is View.
+    ''' the collected errors. The document is closed and disposed unless the output is View and the
+    ''' run succeeded.
     ''' </summary>
     Public Sub R_GetReport()
 
@@ -898,9 +902,9 @@ Public Class CrystalClass
         Catch ex As Exception
             loEx.Add(ex)
         Finally
-            ' The viewer is shown non-modally and still uses the document, so only non-View
-            ' outputs close and dispose it here.
-            If leCrystalOutput <> R_eCrystalOutputOption.View Then
+            ' The viewer is shown non-modally and still uses the document, so it is closed and
+            ' disposed here only for non-View outputs or when the run failed.
+            If leCrystalOutput <> R_eCrystalOutputOption.View OrElse loEx.Haserror = True Then
                 If loReportDoc IsNot Nothing Then
                     loReportDoc.Close()
                     loReportDoc.Dispose()

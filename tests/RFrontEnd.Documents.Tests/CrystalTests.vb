@@ -84,6 +84,18 @@ Public Class CrystalTests
     End Sub
 
     <Fact>
+    Public Sub DisplayMode_Pdf_WritesTheLoadedLayout()
+        Dim lcPdf As String = Path.Combine(Ui.TemporaryPath, "U01_Layout.pdf")
+        File.Delete(lcPdf)
+
+        Dim loShown = Ui.OnScreen(Function() _Report(New R_CrystalButton With {.R_ReportMode = R_eReportMode.DisplayMode, .R_CrystalOutput = R_eCrystalOutputOption.Pdf, .R_UserAndFileName = "U01_Layout"}),
+                                  Sub(poButton) poButton.PerformClick())
+
+        Assert.Empty(loShown)
+        Assert.True(File.Exists(lcPdf))
+    End Sub
+
+    <Fact>
     Public Sub MissingLayout_ShowsTheLoadError()
         Dim loShown = Ui.OnScreen(Function() _Report(New R_CrystalButton, New ReportScreen With {.Layout = _cLayout & ".missing"}),
                                   Sub(poButton) poButton.PerformClick())

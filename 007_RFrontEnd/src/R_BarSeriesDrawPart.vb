@@ -38,12 +38,15 @@ Public Class R_BarSeriesDrawPart
             methodInfo.Invoke(area, Nothing)
             treint = methodInfo.Invoke(area, Nothing)
             Dim rectangle As RectangleF = CType(treint, RectangleF)
-            g.Clip = New Region(rectangle)
+            Using clipRegion As New Region(rectangle)
+                g.Clip = clipRegion
+            End Using
         End If
         ' Drawn inside the clip. When the element is not a series, the bars are drawn without
         ' clipping.
         DrawSeriesParts()
         g.Clip = oldClip
+        oldClip.Dispose()
         g.Restore(gState)
     End Sub
 End Class

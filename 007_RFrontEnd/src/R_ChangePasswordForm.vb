@@ -77,10 +77,10 @@ Partial Public Class R_ChangePasswordForm
                     }
                     ' GET Policy
                     _oSecurityPolicyDTO = R_SecurityPolicyClient.R_GetSecurityPolicy(loSecurityPolicy)
-                    _oSecurityPolicyDTO.CCOMPANY_ID = _cCompanyId.Trim()
-                    _oSecurityPolicyDTO.CUSER_ID = _cUserId.Trim()
-                    _oSecurityPolicyDTO.cSecurityAndAccountPolicy = _cSecurityAndAccountPolicy
                     If _oSecurityPolicyDTO IsNot Nothing Then
+                        _oSecurityPolicyDTO.CCOMPANY_ID = _cCompanyId.Trim()
+                        _oSecurityPolicyDTO.CUSER_ID = _cUserId.Trim()
+                        _oSecurityPolicyDTO.cSecurityAndAccountPolicy = _cSecurityAndAccountPolicy
                         With _oSecurityPolicyDTO
                             ' Length is measured after Trim, so outer spaces do not count. With a
                             ' minimum of 8, "  abc123  " counts as 6 and is rejected.
@@ -106,7 +106,7 @@ Partial Public Class R_ChangePasswordForm
                                 ' The hash is salted with the lower-cased user id, the same way
                                 ' the password is stored below, so equal passwords produce equal
                                 ' hashes. True means the hash is already in the history.
-                                If R_SecurityPolicyClient.R_CheckPasswordHistory(.CCOMPANY_ID, .CUSER_ID, R_Common.R_Utility.HashPassword(txtNew.Text.Trim(), .CUSER_ID.ToLower()), .cSecurityAndAccountPolicy) Then
+                                If R_SecurityPolicyClient.R_CheckPasswordHistory(.CCOMPANY_ID, .CUSER_ID, R_Common.R_Utility.HashPassword(txtNew.Text.Trim(), _cUserId.ToLower()), .cSecurityAndAccountPolicy) Then
                                     loEx.Add("EFC030", String.Format(R_FrontEnd.R_ExternalException.R_GetClassError("EFC030", "", "", "").ErrDescp, .IENFORCE_PASSWORD_HISTORY.ToString))
                                 End If
                             End If
@@ -147,7 +147,7 @@ Partial Public Class R_ChangePasswordForm
                                     End If
                                 Next
                                 ' CANNOT CONTAIN USER ID
-                                llIsContainUserID = txtNew.Text.Trim().Contains(.CUSER_ID)
+                                llIsContainUserID = txtNew.Text.Trim().IndexOf(.CUSER_ID, StringComparison.OrdinalIgnoreCase) >= 0
                                 If .LINCLUDE_LETTER Then
                                     If Not llIsLetter Then
                                         llIsValid = llIsValid And False
@@ -178,8 +178,8 @@ Partial Public Class R_ChangePasswordForm
                                         loEx.Add(R_FrontEnd.R_ExternalException.R_GetClassError("EFC035", "", "", ""))
                                     End If
                                 End If
-                                ' String.Contains is ordinal and case-sensitive, so the user id in
-                                ' a different case is not caught.
+                                ' The search ignores case, so the user id in a different case is
+                                ' also caught.
                                 If .LCANNOT_CONTAIN_USER_ID Then
                                     If llIsContainUserID Then
                                         llIsValid = llIsValid And False

@@ -89,7 +89,8 @@ Public Class ChangePasswordTests
                           ("Old#Pass1", "12345678", "12345678", "efc029 efc031 efc032 efc033 efc035"),
                           ("Old#Pass1", "Abcdefg#", "Abcdefg#", "efc029 efc034"),
                           ("Old#Pass1", "Old#Pass1", "Old#Pass1", "efc029 efc030"),
-                          ("Old#Pass1", "tester#A1", "tester#A1", "efc029 efc036")}
+                          ("Old#Pass1", "tester#A1", "tester#A1", "efc029 efc036"),
+                          ("Old#Pass1", "TESTER#a1", "TESTER#a1", "efc029 efc036")}
         Dim loShown As New List(Of String)
         Dim loAnswers As New List(Of Tuple(Of Type, Action(Of Form)))
 

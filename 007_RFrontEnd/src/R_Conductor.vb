@@ -977,6 +977,7 @@ Public Class R_Conductor
                 Dim lcheader As String = R_Utility.R_GetMessage(GetType(Resources_Dummy_Class), "CancelHeader", System.Threading.Thread.CurrentThread.CurrentUICulture, "R_FrontEnd_msgrsc")
                 Dim loRes As DialogResult = R_RadMessageBox.Show(lcMessId, lcheader, MessageBoxButtons.YesNo)
                 If loRes = Windows.Forms.DialogResult.No Then
+                    llCancel = True
                     Return
                 End If
             End If
@@ -1007,9 +1008,11 @@ Public Class R_Conductor
         Catch ex As Exception
             loex.Add(ex)
         Finally
-            _SetActivePredefined(False)
-            _LockException()
-            _oForm.R_IsCRUDActive = False
+            If llCancel = False Then
+                _SetActivePredefined(False)
+                _LockException()
+                _oForm.R_IsCRUDActive = False
+            End If
         End Try
 
         If loex.Haserror Then
@@ -1231,7 +1234,6 @@ Public Class R_Conductor
             RaiseEvent R_ServiceSave(loGridEntity, _eMode, loEntity)
             If loEntity Is Nothing Then
                 loEx.Add(R_FrontEnd.R_ExternalException.R_GetClassError("EFC017", "", "", ""))
-                SetCurrentData(loEntity)
                 Exit Try
             End If
 

@@ -142,6 +142,27 @@ Public Class DepartmentsTests
     End Sub
 
     <Fact>
+    Public Sub Conductor_DeclinedCancelKeepsTheEditAndItsLock()
+        Dim loForm As GSM00500Form = OpenDepartments()
+        Dim lcLocks As String = "SELECT COUNT(*) FROM R_RECORD_LOCK WHERE CKEY_VALUE = 'C01|ACC|'"
+        Ui(Sub()
+               SelectRow(loForm.gridDept, "ACC")
+               loForm.btnEdit.PerformClick()
+               loForm.conductorDept.R_DisableCancelConfirmation = False
+           End Sub)
+
+        Agree = False
+        Ui(Sub() loForm.btnCancel.PerformClick())
+        Assert.Single(Shown)
+        Assert.Equal(1, Query(Of Integer)(lcLocks).Single())
+        Assert.True(Ui(Function() loForm.R_IsCRUDActive AndAlso loForm.conductorDept.R_Mode = R_Conductor.e_Mode.EditMode))
+
+        Agree = True
+        Ui(Sub() loForm.btnCancel.PerformClick())
+        Assert.Equal(0, Query(Of Integer)(lcLocks).Single())
+    End Sub
+
+    <Fact>
     Public Sub Conductor_AccessLettersDecideTheButtons()
         WithAccess("A,V", Sub()
                               Dim loForm As GSM00500Form = Find(Of GSM00500Form)(Main.dockMain)

@@ -65,7 +65,7 @@ Public Class R_CropImageButton
 		Dim lcRtn As R_Exception = New R_Exception()
 
 		Try
-			Dim loFrmCrop As R_CropImageForm = New R_CropImageForm()
+			Using loFrmCrop As R_CropImageForm = New R_CropImageForm()
 
 			If loFrmCrop IsNot Nothing Then
 				loFrmCrop.Owner = Me.FindForm()
@@ -79,6 +79,7 @@ Public Class R_CropImageButton
 					RaiseEvent R_GetResult(_ImageData)
 				End If
 			End If
+			End Using
 		Catch ex As Exception
 			lcRtn.Add(ex)
 		End Try

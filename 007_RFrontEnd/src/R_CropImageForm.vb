@@ -9,6 +9,7 @@ Public Class R_CropImageForm
     Private _Image As Image = Nothing
     Private _Frame As R_ImageFrame = Nothing
     Private _CropImageButton As R_RadButton = Nothing
+    Private _BrowsedImage As Image = Nothing
 
     Public Property R_Image As Image
         Set(value As Image)
@@ -65,18 +66,27 @@ Public Class R_CropImageForm
     End Sub
 
     Private Sub btnBrowse_Click(sender As Object, e As EventArgs) Handles btnBrowse.Click
-        Dim loDiaglog As New OpenFileDialog()
+        Using loDiaglog As New OpenFileDialog()
 
         ' Opens in the parent of the application folder.
         loDiaglog.InitialDirectory = Path.GetDirectoryName(My.Application.Info.DirectoryPath)
         loDiaglog.Filter = "Image Files|*.jpg;*.jpeg;*.png"
         If loDiaglog.ShowDialog() = DialogResult.OK Then
             If File.Exists(loDiaglog.FileName) Then
-                _Image = Image.FromFile(loDiaglog.FileName)
-                pbImage.Image = _Image
-                _Frame.SetPictureBox(pbImage)
+                Try
+                    Using loFile As Image = Image.FromFile(loDiaglog.FileName)
+                        _Image = New Bitmap(loFile)
+                    End Using
+                    pbImage.Image = _Image
+                    _Frame.SetPictureBox(pbImage)
+                    If _BrowsedImage IsNot Nothing Then _BrowsedImage.Dispose()
+                    _BrowsedImage = _Image
+                Catch ex As Exception
+                    R_RadMessageBox.Show(ex.Message)
+                End Try
             End If
         End If
+        End Using
     End Sub
 
     Private Sub R_CropImageForm_Load(sender As Object, e As EventArgs) Handles Me.Load

@@ -24,6 +24,7 @@ Partial Public Class R_CrystalButton
     Public Sub New()
         MyBase.New()
         InitializeComponent()
+        R_NoDataMessage = "No data to display"
     End Sub
 
 #Region "Property"

@@ -93,9 +93,8 @@ Public Class R_CrystalOptionButton
         End Get
         Set(ByVal value As R_TextCrystalButton)
             _eText = value
-            ' Only the inner button's caption changes, and it becomes the enum member name: Print
-            ' gives "Print".
-            R_CrystalButton1.Text = value.ToString
+            ' The inner button receives the text enumeration and shows its own caption for it.
+            R_CrystalButton1.R_Text = value
         End Set
     End Property
 

@@ -202,10 +202,13 @@ Public Class R_Detail
                     End Try
                 End With
                 Me.FindForm.Enabled = False
-                Me.FindForm.ResumeLayout(True)
             End If
         Catch ex As Exception
             loEx.Add(ex)
+        Finally
+            If Me.FindForm IsNot Nothing Then
+                Me.FindForm.ResumeLayout(True)
+            End If
         End Try
 
         ' Errors are collected and shown on the calling form instead of propagating to the caller.

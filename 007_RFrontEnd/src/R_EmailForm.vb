@@ -218,7 +218,7 @@ Public Class R_EmailForm
             _To = _To.Replace(",", ";")
             For Each _item As String In _To.Split(";"c)
                 With txtTo
-                    .Items.Add(_item.Trim(), True)
+                    If Not String.IsNullOrWhiteSpace(_item) Then .Items.Add(_item.Trim(), True)
                 End With
             Next
         End If

@@ -121,12 +121,14 @@ Public Class R_EmailTemplateButton
         ' access is used instead.
         Dim lcAccessDetail As String = "A,U,D,P,V" 'Full access. See R_eFrontSetAccess for details
         Dim loEx As New R_Exception
+        Dim llLocked As Boolean = False
 
         Try
             'Is locking necessary?
             If _lWithLock = True Then
                 ' The lock is taken before R_Before_Open_Form is raised.
                 DirectCast(Me.FindForm(), R_FormBase).R_LockUnlockSubDetail(R_eLockUnlock.Lock)
+                llLocked = True
                 lcAccessDetail = DirectCast(Me.FindForm(), R_IFormAccess).R_AccessDetail
             End If
 
@@ -135,6 +137,10 @@ Public Class R_EmailTemplateButton
 
             'Validate loParam, if not set as input parameter for popup then dont proceed
             If loParam Is Nothing Then
+                If llLocked Then
+                    llLocked = False
+                    DirectCast(Me.FindForm(), R_FormBase).R_LockUnlockSubDetail(R_eLockUnlock.Unlock)
+                End If
                 Exit Sub
             End If
 
@@ -181,6 +187,7 @@ Public Class R_EmailTemplateButton
                         DirectCast(DirectCast(Me.FindForm(), Form), R_FormBase).Location = loLoc
                         'Is locking necessary?
                         If _lWithLock = True Then
+                            llLocked = False
                             DirectCast(Me.FindForm(), R_FormBase).R_LockUnlockSubDetail(R_eLockUnlock.Unlock)
                         End If
 
@@ -197,6 +204,10 @@ Public Class R_EmailTemplateButton
                         DirectCast(loFormPopUp, Form).Show()
                     End If
                 Else
+                    If llLocked Then
+                        llLocked = False
+                        DirectCast(Me.FindForm(), R_FormBase).R_LockUnlockSubDetail(R_eLockUnlock.Unlock)
+                    End If
                     Exit Sub
                 End If
             End If
@@ -204,6 +215,14 @@ Public Class R_EmailTemplateButton
         Catch ex As Exception
             ' Exceptions are gathered here and then shown through the host form.
             loEx.Add(ex)
+            If llLocked Then
+                llLocked = False
+                Try
+                    DirectCast(Me.FindForm(), R_FormBase).R_LockUnlockSubDetail(R_eLockUnlock.Unlock)
+                Catch exUnlock As Exception
+                    loEx.Add(exUnlock)
+                End Try
+            End If
         End Try
 
         If loEx.Haserror Then

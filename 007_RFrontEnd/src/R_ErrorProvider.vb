@@ -74,9 +74,9 @@ Public Class R_ErrorProvider
     Public Overloads Sub SetError(ByVal poControl As Control, ByVal pcError As String)
         MyBase.SetError(poControl, pcError)
         If String.IsNullOrWhiteSpace(pcError) = False Then
-            ' Duplicates are detected by Name, and Option Compare Text makes that comparison
-            ' case-insensitive.
-            Dim loFind = _oControl.Where(Function(x) x.Name = poControl.Name).Select(Function(x) x).FirstOrDefault
+            ' Duplicates are detected by reference, so distinct controls sharing a Name are each
+            ' tracked.
+            Dim loFind = _oControl.Where(Function(x) x Is poControl).Select(Function(x) x).FirstOrDefault
             If loFind Is Nothing Then
                 _oControl.Add(poControl)
             End If

@@ -327,10 +327,11 @@ Public Class R_FormBase
 		' falls back to a plain MsgBox.
 		If poException.Haserror Then
 			Try
-				Dim loErrorForm As R_FormBase = New R_ErrorForm
-				' The error list is passed as the error form's parameter, in Detail model.
-				CType(loErrorForm, R_IFormBase)._InitFromMaster(poException.GetErrorList(), R_eFormModel.Detail, Nothing, Nothing)
-				loErrorForm.ShowDialog()
+				Using loErrorForm As R_FormBase = New R_ErrorForm
+					' The error list is passed as the error form's parameter, in Detail model.
+					CType(loErrorForm, R_IFormBase)._InitFromMaster(poException.GetErrorList(), R_eFormModel.Detail, Nothing, Nothing)
+					loErrorForm.ShowDialog()
+				End Using
 			Catch ex As Exception
 				MsgBox(ex.Message)
 			End Try

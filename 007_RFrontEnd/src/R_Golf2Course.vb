@@ -138,6 +138,14 @@ Partial Public Class R_Golf2Course
         ' Both sides are cleared before anything is added, so a side whose new flight is skipped
         ' is left empty rather than showing the previous one.
         R_RemoveFlight(eWhichFlight.AllFlight)
+        L_IsCadyRequest = False
+        L_IsGolfCartRequest = False
+        L_NumberOfCaddy = 0
+        L_NumberOfCart = 0
+        R_IsCadyRequest = False
+        R_IsGolfCartRequest = False
+        R_NumberOfCaddy = 0
+        R_NumberOfCart = 0
 
         ' A TimeZone of 0 leaves both panels empty; only the tee time label is updated.
         If poFlight2Course.TimeZone <> 0 Then

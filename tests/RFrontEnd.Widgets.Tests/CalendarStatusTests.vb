@@ -85,6 +85,18 @@ Public Class CalendarStatusTests
                    Next
 
                    Assert.Equal({"Edit Tournament", "Note 20300407 Tournament 8am", "Open 20300408"}, _oEvents)
+
+                   ' June 2030 starts on a Saturday and has 30 days: six rows, also where weeks start on Monday.
+                   Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-GB")
+                   Try
+                       _oCalendar.R_CalendarDate = #6/1/2030#
+                       _oCalendar.R_CutOffDate = #6/1/2030#
+                       _oCalendar.R_ActiveDays = 29
+                       _Mouse("MouseDoubleClick", MouseButtons.Left, New Point(70, _oCalendar.ClientSize.Height - 30))
+                   Finally
+                       Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
+                   End Try
+                   Assert.Equal("Open 20300630", _oEvents.Last())
                    _oCalendar.FindForm().Dispose()
                End Sub)
     End Sub

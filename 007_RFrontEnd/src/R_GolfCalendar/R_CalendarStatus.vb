@@ -604,6 +604,9 @@ Public Class R_CalendarStatus
         ' control never shows a half-drawn grid.
         Dim chartBitmap As New Bitmap(Me.ClientSize.Width, Me.ClientSize.Height)
         Dim buffer As Graphics = Graphics.FromImage(chartBitmap)
+        Dim loGreyBrush As New SolidBrush(Color.FromArgb(234, 234, 234))
+        Dim loDimBrush As New SolidBrush(Color.FromArgb(170, 170, 170))
+        Try
 
         e.Graphics.TextRenderingHint = System.Drawing.Text.TextRenderingHint.AntiAliasGridFit
         buffer.TextRenderingHint = System.Drawing.Text.TextRenderingHint.AntiAliasGridFit
@@ -675,11 +678,11 @@ Public Class R_CalendarStatus
                        New Date(Me._calendarDate.Year, Me._calendarDate.Month, lnCurDate) > DateAdd(DateInterval.Day, _ActiveDays, _CutOffDate.Date) Then
 
                         ' Days outside the bookable window are filled grey.
-                        buffer.FillRectangle(New SolidBrush(Color.FromArgb(234, 234, 234)), x, y, cellWidth, cellHeight)
+                        buffer.FillRectangle(loGreyBrush, x, y, cellWidth, cellHeight)
                     Else
                         If loFlagList IsNot Nothing Then
                             If loFlagList.IsDayOff OrElse loFlagList.IsFullMaintenance Then
-                                buffer.FillRectangle(New SolidBrush(Color.FromArgb(234, 234, 234)), x, y, cellWidth, cellHeight)
+                                buffer.FillRectangle(loGreyBrush, x, y, cellWidth, cellHeight)
                             End If
                         End If
                     End If
@@ -768,12 +771,14 @@ Public Class R_CalendarStatus
                     ' Counts back from the end of the previous month. If it has 30 days and this
                     ' month starts on Wednesday (3 leading cells), the cells show 28, 29, 30.
                     Dim lnDayOfBeginMonth As Integer = DateTime.DaysInMonth(Me._calendarDate.AddMonths(-1).Year, Me._calendarDate.AddMonths(-1).Month) - lnCurDay + 1
-                    buffer.DrawString(lnDayOfBeginMonth.ToString(CultureInfo.InvariantCulture), Me._daysFont, New SolidBrush(Color.FromArgb(170, 170, 170)), x + 5, y + 2)
+                    buffer.DrawString(lnDayOfBeginMonth.ToString(CultureInfo.InvariantCulture), Me._daysFont, loDimBrush, x + 5, y + 2)
 
                     lnCurDay = lnCurDay - 1
                 End If
 
-                buffer.DrawRectangle(New Pen(Color.Black, 3), x, y, cellWidth, cellHeight)
+                Using loCellPen As New Pen(Color.Black, 3)
+                    buffer.DrawRectangle(loCellPen, x, y, cellWidth, cellHeight)
+                End Using
 
                 ' This also holds in the same pass that drew the last day. The first time through
                 ' only sets the flag, so that cell is not overwritten with next month's "1".
@@ -783,9 +788,9 @@ Public Class R_CalendarStatus
                         lbIsMonthEnd = True
                     Else
                         If lnNextMonthDifference = 1 Then
-                            buffer.DrawString(Me._calendarDate.AddMonths(1).ToString(IIf(Thread.CurrentThread.CurrentUICulture.TwoLetterISOLanguageName.Equals("ja", StringComparison.InvariantCultureIgnoreCase), "MMMM", "MMM"), Thread.CurrentThread.CurrentUICulture) + " " + lnNextMonthDifference.ToString(CultureInfo.InvariantCulture), Me._daysFont, New SolidBrush(Color.FromArgb(170, 170, 170)), x + 5, y + 2)
+                            buffer.DrawString(Me._calendarDate.AddMonths(1).ToString(IIf(Thread.CurrentThread.CurrentUICulture.TwoLetterISOLanguageName.Equals("ja", StringComparison.InvariantCultureIgnoreCase), "MMMM", "MMM"), Thread.CurrentThread.CurrentUICulture) + " " + lnNextMonthDifference.ToString(CultureInfo.InvariantCulture), Me._daysFont, loDimBrush, x + 5, y + 2)
                         Else
-                            buffer.DrawString(lnNextMonthDifference.ToString(CultureInfo.InvariantCulture), Me._daysFont, New SolidBrush(Color.FromArgb(170, 170, 170)), x + 5, y + 2)
+                            buffer.DrawString(lnNextMonthDifference.ToString(CultureInfo.InvariantCulture), Me._daysFont, loDimBrush, x + 5, y + 2)
                         End If
 
                         lnNextMonthDifference = lnNextMonthDifference + 1
@@ -888,10 +893,12 @@ Public Class R_CalendarStatus
 
                         Dim BeginRect = RoundedRectangle.Create(EventRec.X + 4, EventRec.Y + PrintHeaderPositionY, cellWidth - 8, Size.Height, 5, RoundedRectangle.RectangleCorners.All)
 
-                        buffer.FillPath(New SolidBrush(c), BeginRect)
-                        buffer.DrawPath(Pens.Transparent, BeginRect)
+                        Using loFillBrush As New SolidBrush(c), loTextBrush As New SolidBrush(calendarEvent.EventTextColor)
+                            buffer.FillPath(loFillBrush, BeginRect)
+                            buffer.DrawPath(Pens.Transparent, BeginRect)
 
-                        buffer.DrawString(calendarEvent.EventText, calendarEvent.EventFont, New SolidBrush(calendarEvent.EventTextColor), PrintPositionX, PrintPositionY + PrintHeaderPositionY)
+                            buffer.DrawString(calendarEvent.EventText, calendarEvent.EventFont, loTextBrush, PrintPositionX, PrintPositionY + PrintHeaderPositionY)
+                        End Using
 
                         Dim statusCalendarEvent As New CalendarEvent()
                         statusCalendarEvent.EventArea = New Rectangle(EventRec.X + 1, EventRec.Y + PrintHeaderPositionY, cellWidth - 1, Size.Height)
@@ -921,10 +928,12 @@ Public Class R_CalendarStatus
 
                         Dim BeginRect = RoundedRectangle.Create(loRecord, 5, RoundedRectangle.RectangleCorners.All)
 
-                        buffer.FillPath(New SolidBrush(c), BeginRect)
-                        buffer.DrawPath(Pens.DarkGray, BeginRect)
+                        Using loFillBrush As New SolidBrush(c), loTextBrush As New SolidBrush(calendarEvent.EventTextColor)
+                            buffer.FillPath(loFillBrush, BeginRect)
+                            buffer.DrawPath(Pens.DarkGray, BeginRect)
 
-                        buffer.DrawString(calendarEvent.EventText, calendarEvent.EventFont, New SolidBrush(calendarEvent.EventTextColor), loRecord)
+                            buffer.DrawString(calendarEvent.EventText, calendarEvent.EventFont, loTextBrush, loRecord)
+                        End Using
 
                         Dim noteCalendarEvent As New CalendarEvent() With {.EventArea = New Rectangle(EventRec.X + 1, EventRec.Y + offset, cellWidth - 1, lnHeight), _
                                                                            .Event = calendarEvent, _
@@ -939,7 +948,12 @@ Public Class R_CalendarStatus
         buffer.Dispose()
 
         e.Graphics.DrawImage(chartBitmap, 0, 0, Me.ClientSize.Width, Me.ClientSize.Height)
-        chartBitmap.Dispose()
+        Finally
+            loGreyBrush.Dispose()
+            loDimBrush.Dispose()
+            buffer.Dispose()
+            chartBitmap.Dispose()
+        End Try
     End Sub
 #End Region
 
@@ -995,10 +1009,10 @@ Public Class R_CalendarStatus
     Private Function NumberOfWeeks(ByVal ldLastDate As DateTime) As Integer
         Dim ldFirstDate As New DateTime(ldLastDate.Year, ldLastDate.Month, 1)
 
-        ' Extends to the last day of the final week (the day before the next FirstDayOfWeek), then
-        ' counts weeks from the 1st. A 31-day month starting on Saturday, with Sunday first, spans
-        ' 35 days, so 35 \ 7 + 1 = 6 rows.
-        While ldLastDate.Date.AddDays(1).DayOfWeek <> System.Globalization.CultureInfo.CurrentCulture.DateTimeFormat.FirstDayOfWeek
+        ' Extends to the last day of the final week (the day before the next Sunday, as the grid
+        ' starts on Sunday), then counts weeks from the 1st. A 31-day month starting on Saturday
+        ' spans 35 days, so 35 \ 7 + 1 = 6 rows.
+        While ldLastDate.Date.AddDays(1).DayOfWeek <> DayOfWeek.Sunday
             ldLastDate = ldLastDate.AddDays(1)
         End While
 

@@ -91,10 +91,9 @@ Public Class R_GolfChooseSlotTarget
                     loChk = chkBox4
             End Select
             If loChk.Checked Then
-                ' PlayerSequence here is the box position, not the player's own sequence. For
-                ' sequences 2, 5 and 7, checking the second box gives 2, not 5. PlayerName is the
-                ' whole label text.
-                _oSelectedPlayers.Add(New InnerPlayer With {.PlayerSequence = lnI, .PlayerName = loChk.Text.Trim})
+                ' The offered player shown in this box, with its own sequence. For sequences 2, 5
+                ' and 7, checking the second box gives the player of sequence 5.
+                _oSelectedPlayers.Add(_oSeqPlay(lnI - 1))
                 lnResult += 1
             End If
         Next

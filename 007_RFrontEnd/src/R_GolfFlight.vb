@@ -1471,16 +1471,9 @@ Public Property R_TeeTime As String
                         End If
                         'NOTE Min max handle finish
 
-                        ltToPlayerSlots.Clear()
-
-                        For Each lcPlayer In loChooseSlot._oSelectedPlayers
-                            ' PlayerSequence is used directly as the slot index 1 to 4. A value
-                            ' outside that range gives Nothing, and that player is skipped.
-                            lcOneSlot = R_GetSlotAt(lcPlayer.PlayerSequence)
-                            If lcOneSlot IsNot Nothing Then
-                                ltToPlayerSlots.Add(lcOneSlot)
-                            End If
-                        Next
+                        ' Each chosen player is one of _oPlayers, which keeps the order of
+                        ' ltToPlayerSlots, so its index there gives its slot.
+                        ltToPlayerSlots = loChooseSlot._oSelectedPlayers.Select(Function(x) ltToPlayerSlots(loChooseSlot._oPlayers.IndexOf(x))).ToList
                     Else
                         'swap all slots'
                         'no need to do anything'

@@ -99,6 +99,29 @@ Public Class GolfReservationTests
     End Sub
 
     <Fact>
+    Public Sub ChosenPlayer_IsTheOneSwapped_WhateverItsSequence()
+        Ui.Run(Sub()
+                   _Load()
+                   ' 07:10 course 1: R2-1 checked out, R2-2 and R2-3 with sequences 5 and 7.
+                   Dim loTee = _Tee("07:10", "R2", 3)
+                   loTee.LeftFlight.NumberOfPlayerCO = 1
+                   loTee.LeftFlight.Slot1.PlayerStatus = ePlayerStatus.CheckOut
+                   loTee.LeftFlight.Slot2.PlayerSequence = 5
+                   loTee.LeftFlight.Slot3.PlayerSequence = 7
+                   _oBoard.R_Update2Course(loTee)
+                   Ui.WhenOpen(Of R_GolfChooseSlotTarget)(Sub(poDialog)
+                                                             Ui.Find(Of CheckBox)(poDialog, "chkBox1").Checked = True
+                                                             Ui.Find(Of Button)(poDialog, "btnOk").PerformClick()
+                                                         End Sub)
+                   _Flight("07:00", 1).R_GetSlotAt(1).R_IsSelected = True
+                   _Drop(_Flight("07:00", 1), _Flight("07:10", 1))
+
+                   Assert.Equal({"Swap [R1-1] > 07:10/1 [R2-2]"}, _oEvents)
+                   _oBoard.FindForm().Dispose()
+               End Sub)
+    End Sub
+
+    <Fact>
     Public Sub SelectedPlayers_MoveWhenTargetHasNoneToSwap_AndNothingWhenChoiceCancelled()
         Ui.Run(Sub()
                    _Load()

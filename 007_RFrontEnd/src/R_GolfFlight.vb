@@ -1331,6 +1331,7 @@ Public Property R_TeeTime As String
         Dim ltSlots As List(Of R_GolfSlot) = Nothing
 
         Dim lcOneSlot As R_GolfSlot
+        Dim loChooseSlot As R_GolfChooseSlotTarget = Nothing
 
         Dim lcDragFromInfo As C_DragFromInfo
         Dim lcDropToInfo As C_DropToInfo
@@ -1390,7 +1391,7 @@ Public Property R_TeeTime As String
 
                     If Not _IsSwapWoSelected Then
                         'only the selected slots
-                        Dim loChooseSlot = New R_GolfChooseSlotTarget
+                        loChooseSlot = New R_GolfChooseSlotTarget
                         ' Minimum number of target players the user must pick so the selected
                         ' source players fit. Free room in the target is 4 minus its checked-out
                         ' players minus its movable players. Example: 3 selected, and the target
@@ -1456,6 +1457,7 @@ Public Property R_TeeTime As String
                         If loChooseSlot.ShowDialog(Me) = DialogResult.Cancel Then
                             loChooseSlot._oPlayers.Clear()
                             loChooseSlot._oSelectedPlayers.Clear()
+                            loChooseSlot.Dispose()
                             loChooseSlot = Nothing
                             Exit Sub
                         Else
@@ -1612,6 +1614,9 @@ continuecheck:
                 ltSlots.Clear()
                 ltSlots = Nothing
 
+            End If
+            If loChooseSlot IsNot Nothing Then
+                loChooseSlot.Dispose()
             End If
         End Try
     End Sub

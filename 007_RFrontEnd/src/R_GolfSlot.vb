@@ -561,6 +561,7 @@ Partial Public Class R_GolfSlot
     Friend Sub _DisplayIt()
 
         'tambahan
+        lblAgentId.Text = ""
         If Me._IsCaddyAssignment Then
             If Not String.IsNullOrWhiteSpace(Me._CaddyName) Then
                 lblAgentId.Text = Me._CaddyName
@@ -777,13 +778,15 @@ Partial Public Class R_GolfSlot
 
         Try
             Dim loFont As Font = Me.Font
-            Dim loBrush As New SolidBrush(SystemColors.ControlText)
+            Using loBrush As New SolidBrush(SystemColors.ControlText)
             Dim loStrArr() = e.ToolTipText.Split(vbLf)
             Dim lnWidthArr(loStrArr(0).Split(vbTab).Length - 1) As Single
             Dim lnHeightArr(loStrArr.Length - 1) As Single
             For i As Integer = 0 To lnWidthArr.Length - 1
                 For k As Integer = 0 To loStrArr.Length - 1
-                    Dim tmpStr As String = loStrArr(k).Split(vbTab)(i)
+                    Dim loParts() = loStrArr(k).Split(vbTab)
+                    If i >= loParts.Length Then Continue For
+                    Dim tmpStr As String = loParts(i)
                     Dim size = e.Graphics.MeasureString(tmpStr, loFont)
                     If size.Width > lnWidthArr(i) Then lnWidthArr(i) = size.Width
                     If size.Height > lnHeightArr(k) Then lnHeightArr(k) = size.Height
@@ -806,7 +809,7 @@ Partial Public Class R_GolfSlot
                 Next
                 lnTop += lnHeightArr(i)
             Next
-            loBrush.Dispose()
+            End Using
         Catch ex As Exception
         End Try
     End Sub

@@ -28,6 +28,10 @@ Public Class R_GridViewCheckedComboBoxDataItem
     End Property
 
     Protected Overrides Sub SetDataBoundItem(dataBinding As Boolean, value As Object)
+        Dim oldNotifier As INotifyPropertyChanged = TryCast(DataBoundItem, INotifyPropertyChanged)
+        If oldNotifier IsNot Nothing Then
+            RemoveHandler oldNotifier.PropertyChanged, AddressOf item_PropertyChanged
+        End If
         MyBase.SetDataBoundItem(dataBinding, value)
 
         ' Only bound items that raise PropertyChanged are tracked. Other items keep Checked as

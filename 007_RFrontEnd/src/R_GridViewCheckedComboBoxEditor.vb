@@ -1,3 +1,4 @@
+Imports System.Collections.Generic
 Imports Telerik.WinControls
 Imports Telerik.WinControls.UI
 
@@ -19,6 +20,9 @@ Public Class R_GridViewCheckedComboBoxEditor
             Try
                 Dim element As R_GridViewCheckedComboBoxEditorElement = TryCast(EditorElement, R_GridViewCheckedComboBoxEditorElement)
                 If element IsNot Nothing Then
+                    For Each i As RadListDataItem In element.Items
+                        i.Selected = False
+                    Next
                     Dim values As Object() = TryCast(newValue, Object())
                     If values IsNot Nothing Then
                         For Each o As Object In values
@@ -41,9 +45,12 @@ Public Class R_GridViewCheckedComboBoxEditor
             Try
                 Dim element As R_GridViewCheckedComboBoxEditorElement = TryCast(EditorElement, R_GridViewCheckedComboBoxEditorElement)
                 If element IsNot Nothing Then
-                    ' Returns the SelectedItems collection, not the Object() of keys the setter
-                    ' accepts.
-                    Return element.ListElement.SelectedItems
+                    ' Returns the Object() of keys the setter accepts.
+                    Dim keys As New List(Of Object)()
+                    For Each i As RadListDataItem In element.ListElement.SelectedItems
+                        keys.Add(i.Value)
+                    Next
+                    Return keys.ToArray()
                 End If
 
                 Return MyBase.Value

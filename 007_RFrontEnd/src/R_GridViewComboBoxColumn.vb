@@ -86,7 +86,7 @@ Public Class R_GridViewComboBoxColumn
     End Property
 
     ''' <summary>
-    ''' The constructors do not copy DropDownList to the base. The base style changes only through
+    ''' The constructors copy DropDownList to the base. After that the base style changes only through
     ''' this setter.
     ''' </summary>
     <Browsable(True)>
@@ -103,11 +103,13 @@ Public Class R_GridViewComboBoxColumn
 
     Public Sub New()
         MyBase.AutoCompleteMode = _AutoComplete
+        MyBase.DropDownStyle = _DropDownStyle
     End Sub
 
     Public Sub New(pcParam1 As String, pcParam2 As String)
         MyBase.New(pcParam1, pcParam2)
         MyBase.AutoCompleteMode = _AutoComplete
+        MyBase.DropDownStyle = _DropDownStyle
     End Sub
 
 

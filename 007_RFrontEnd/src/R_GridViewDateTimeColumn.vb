@@ -103,7 +103,7 @@ Public Class R_GridViewDateTimeColumn
     <Category("Sollania FrontEnd Library")>
     Public Property R_MaxDate As DateTime
         Get
-            If _MaxDate.ToString("yyyyMMdd") = "00010101" Then
+            If _MaxDate.ToString("yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture) = "00010101" Then
                 Return DateTime.ParseExact("99981231", "yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture)
             Else
                 Return _MaxDate

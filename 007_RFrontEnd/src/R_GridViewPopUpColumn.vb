@@ -40,7 +40,7 @@ Public Class R_GridViewPopUpColumn
         End Set
     End Property
 
-    <DefaultValue(False)>
+    <DefaultValue(CType(Nothing, String))>
     <Category("Sollania FrontEnd Library")>
     Public Property R_Title() As String
         Get

@@ -116,10 +116,12 @@ Public Class R_ImageFrame
 	End Sub
 
 	Private Sub Draw(poGraphics As System.Drawing.Graphics)
-		poGraphics.DrawRectangle(New Pen(_FrameColor), _ImageFrame)
+		Using lPen As New Pen(_FrameColor)
+		poGraphics.DrawRectangle(lPen, _ImageFrame)
 		For Each item As PosSizableRect In [Enum].GetValues(GetType(PosSizableRect))
-			poGraphics.DrawRectangle(New Pen(_FrameColor), GetRect(item))
+			poGraphics.DrawRectangle(lPen, GetRect(item))
 		Next
+		End Using
 	End Sub
 
 	Private Sub SetBitmapFile(pcFilename As String)

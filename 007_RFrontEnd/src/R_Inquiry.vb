@@ -77,6 +77,7 @@ Public Class R_Inquiry
                     ' that name exists, it is only activated, and the newly loaded form is not
                     ' added.
                     loDocumentWindow = loACTDocument.DockWindows("DockWindow" & lcName.Trim & "Inquiry")
+                    loForm.Dispose()
                 Catch ex As System.Collections.Generic.KeyNotFoundException
                     loDocumentWindow = New R_DocumentWindow
                     loDocumentWindow.Name = "DockWindow" & lcName.Trim & "Inquiry"

@@ -198,6 +198,9 @@ Public Partial Class R_LookUp
             loEx.Add(ex)
         Finally
             ' The dialog is released here on every path, including after an error.
+            If Me.FindForm() IsNot Nothing Then
+                Me.FindForm().Enabled = True
+            End If
             If loTargetForm IsNot Nothing Then
                 loTargetForm.R_Dispose()
                 loTargetForm = Nothing

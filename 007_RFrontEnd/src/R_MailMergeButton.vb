@@ -8,7 +8,7 @@ Public Class R_MailMergeButton
     Private _MailMergeOutput As R_eMailMergeOutputOption = R_eMailMergeOutputOption.View
     Private _MailMergeOption As R_MailMergeOutputOption
     Private _MailMergeTemplate As R_MailMergeTemplateDropDownListUC
-    Private _cNodataMessage As String = ""
+    Private _cNodataMessage As String = "No data to display"
     Private _ExportFilePath As String = ""
 
     Const C_ServiceName As String = "Helper/R_MailMergeService.svc"
@@ -138,6 +138,7 @@ Public Class R_MailMergeButton
 
     Public Sub New()
         MyBase.New()
+        _MailMergeCls.R_NoDataMessage = _cNodataMessage
     End Sub
 
     Private Sub R_MailMergeButton_Click(sender As Object, e As EventArgs) Handles Me.Click

@@ -171,7 +171,7 @@ Friend Class R_MailMergeClass
                     ' Count is late-bound on Object, so the data must expose a Count member or
                     ' this line throws at run time.
                     If loData.count > 0 Then
-                        Dim loMailMerge As R_MailMergeForm = New R_MailMergeForm()
+                        Using loMailMerge As R_MailMergeForm = New R_MailMergeForm()
                         If loMailMerge IsNot Nothing Then
                             loMailMerge.Owner = _oParentForm
                             loMailMerge.StartPosition = FormStartPosition.CenterScreen
@@ -189,6 +189,7 @@ Friend Class R_MailMergeClass
 
                             RaiseEvent R_After_Open_Form()
                         End If
+                        End Using
                     Else
                         Throw New Exception(_cNodataMessage.Trim)
                     End If
@@ -215,6 +216,10 @@ Friend Class R_MailMergeClass
 
                 If String.IsNullOrWhiteSpace(_ExportFilePath) Then
                     Throw New Exception(R_ExternalException.R_GetClassError("EFC016", "", "", "").ErrDescp)
+                End If
+
+                If loData2 Is Nothing Then
+                    Throw New Exception(R_ExternalException.R_GetClassError("EFC006", "", "", "").ErrDescp)
                 End If
 
                 If loData2.count > 0 Then
@@ -244,6 +249,10 @@ Friend Class R_MailMergeClass
                     Throw New Exception(R_ExternalException.R_GetClassError("EFC016", "", "", "").ErrDescp)
                 End If
 
+                If loData2 Is Nothing Then
+                    Throw New Exception(R_ExternalException.R_GetClassError("EFC006", "", "", "").ErrDescp)
+                End If
+
                 If loData2.count > 0 Then
                     _PrintMailMerge(lbByte, loData2)
                 Else
@@ -270,12 +279,16 @@ Friend Class R_MailMergeClass
 
             ' Either signal cancels: the flag, or any entry added to poErrorList by the handler.
             If llCancel OrElse loEx.ErrorList.Count > 0 Then
-                Return False
+                _Prepare = False
             End If
         Catch ex As Exception
             _Prepare = False
             loEx.Add(ex)
         End Try
+
+        If loEx.Haserror Then
+            _oParentForm.R_DisplayException(loEx)
+        End If
     End Function
 
     Private Sub _GetDataAndParameterFoMailMerge(ByRef paByteFormData As Byte(),
@@ -311,6 +324,8 @@ Friend Class R_MailMergeClass
         Catch ex As Exception
             loEx.Add(ex)
         End Try
+
+        loRichEditor.Dispose()
 
         ' Rethrows the gathered errors, which reach the catch in R_GetMailMerge.
         loEx.ThrowExceptionIfErrors()
@@ -352,8 +367,9 @@ Friend Class R_MailMergeClass
                         loFileName = IO.Path.GetFileNameWithoutExtension(_ExportFilePath)
                         RaiseEvent R_OverwriteFileName(sss, loFileName)
 
-                        ' If the handler leaves the name blank, loFilePath keeps the value it had
-                        ' from the previous record.
+                        ' If the handler leaves the name blank, loFilePath stays empty and the
+                        ' export of that record fails.
+                        loFilePath = ""
                         If Not String.IsNullOrWhiteSpace(loFileName) Then
                             loFilePath = IO.Path.GetDirectoryName(_ExportFilePath) & "\" & loFileName & ".docx"
                         End If
@@ -373,6 +389,8 @@ Friend Class R_MailMergeClass
         Catch ex As Exception
             loEx.Add(ex)
         End Try
+
+        loRichEditor.Dispose()
 
         loEx.ThrowExceptionIfErrors()
     End Sub

@@ -433,7 +433,12 @@ Public Class R_MoveResizeRoomButton
         End If
 
         If _CanChangeRoomNumber Then
-            _oActiveRoomButton.R_RoomNumber = _MnuTxtRoomNo.Text
+            Dim lcNewKey As String = _StringToKey(_MnuTxtRoomNo.Text)
+            If Not _oRoomButtonsCollection.ContainsKey(lcNewKey) OrElse _oRoomButtonsCollection(lcNewKey) Is _oActiveRoomButton Then
+                _oRoomButtonsCollection.Remove(_StringToKey(_oActiveRoomButton.R_RoomNumber))
+                _oActiveRoomButton.R_RoomNumber = _MnuTxtRoomNo.Text
+                _oRoomButtonsCollection.Add(_StringToKey(_oActiveRoomButton.R_RoomNumber), _oActiveRoomButton)
+            End If
         End If
 
         ' OK closes the menu through the Cancel handler once its changes are applied.
@@ -468,7 +473,9 @@ Public Class R_MoveResizeRoomButton
 
         For lnloop As Int32 = lnStartCount To 0 Step -1
             If TypeOf (poContainer.Controls(lnloop)) Is R_RoomButton Then
+                Dim loRemoved As Control = poContainer.Controls(lnloop)
                 poContainer.Controls.RemoveAt(lnloop)
+                loRemoved.Dispose()
             End If
         Next
     End Sub
@@ -489,6 +496,8 @@ Public Class R_MoveResizeRoomButton
             RemoveHandler loButton.MouseDown, AddressOf StartMovingOrResizing
             RemoveHandler loButton.MouseUp, AddressOf StopDragOrResizing
             RemoveHandler loButton.MouseMove, AddressOf MoveControl
+            RemoveHandler loButton.MouseHover, AddressOf RoomButtonMouseHover
+            RemoveHandler loButton.MouseLeave, AddressOf RoomButtonMouseLeave
         Next
 
         _oRoomButtonsCollection.Clear()
@@ -664,7 +673,11 @@ Public Class R_MoveResizeRoomButton
     Private disposedValue As Boolean ' To detect redundant calls
 
     Private Sub DisposeContextMenu()
-
+        If _MnuCtxMenuRoom IsNot Nothing Then
+            _MnuFlwPnlRoomNo.Dispose()
+            _MnuCtxMenuRoom.Dispose()
+            _MnuCtxMenuRoom = Nothing
+        End If
     End Sub
 
     Private Sub DisposeRoomControls()
@@ -686,6 +699,7 @@ Public Class R_MoveResizeRoomButton
                 ' NullReferenceException.
                 DisposeRoomControls()
                 DisposeContextMenu()
+                DisposeToolTip()
             End If
         End If
         ' Set even when disposing is False, so later calls do nothing.

@@ -71,6 +71,7 @@ Public Class R_Mover
         ' Both grids stay suspended until the whole batch is moved, so they redraw once.
         _SourceGrid.BeginUpdate()
         _TargetGrid.BeginUpdate()
+        Try
         ' This walks backwards, so rows listed A, B, C are appended to the target as C, B, A.
         For liidx = poListEntity.Count - 1 To 0 Step -1
             Dim loItemToMove As GridViewRowInfo
@@ -91,8 +92,10 @@ Public Class R_Mover
 
             End If
         Next
-        _SourceGrid.EndUpdate(True)
-        _TargetGrid.EndUpdate(True)
+        Finally
+            _SourceGrid.EndUpdate(True)
+            _TargetGrid.EndUpdate(True)
+        End Try
 
         EnableDisableButton()
 
@@ -118,6 +121,7 @@ Public Class R_Mover
 
         _SourceGrid.BeginUpdate()
         _TargetGrid.BeginUpdate()
+        Try
         For liidx = poListEntity.Count - 1 To 0 Step -1
             Dim loItemToMove As GridViewRowInfo
             loItemToMove = poListEntity(liidx)
@@ -131,9 +135,10 @@ Public Class R_Mover
                 _SourceGrid.DataSource.Add(loItemToMove.DataBoundItem)
             End If
         Next
-
-        _SourceGrid.EndUpdate(True)
-        _TargetGrid.EndUpdate(True)
+        Finally
+            _SourceGrid.EndUpdate(True)
+            _TargetGrid.EndUpdate(True)
+        End Try
 
         EnableDisableButton()
     End Sub
@@ -249,8 +254,12 @@ Public Class R_Mover
 
             ' After a rebind, each grid's pair of buttons is re-evaluated with the same rule as
             ' EnableDisableButton.
-            AddHandler _SourceGrid.DataBindingComplete, AddressOf _DataBindingSourceComplete
-            AddHandler _TargetGrid.DataBindingComplete, AddressOf _DataBindingTargetComplete
+            If _SourceGrid IsNot Nothing Then
+                AddHandler _SourceGrid.DataBindingComplete, AddressOf _DataBindingSourceComplete
+            End If
+            If _TargetGrid IsNot Nothing Then
+                AddHandler _TargetGrid.DataBindingComplete, AddressOf _DataBindingTargetComplete
+            End If
 
             ' Tooltip texts are looked up by key in the R_FrontEnd_msgrsc resource.
             rrbAddAll.ButtonElement.ToolTipText = R_Common.R_Utility.R_GetMessage(GetType(LanreNixResources.Resources_Dummy_Class), "_RightAll", Nothing, "R_FrontEnd_msgrsc")
@@ -261,6 +270,7 @@ Public Class R_Mover
     End Sub
 
     Private Sub _DataBindingSourceComplete(ByVal sender As Object, ByVal e As GridViewBindingCompleteEventArgs)
+        If _SourceGrid.DataSource Is Nothing Then Return
         If _SourceGrid.DataSource.Count <= 0 Then
             rrbAdd.Enabled = False
             rrbAddAll.Enabled = False
@@ -270,6 +280,7 @@ Public Class R_Mover
         End If
     End Sub
     Private Sub _DataBindingTargetComplete(ByVal sender As Object, ByVal e As GridViewBindingCompleteEventArgs)
+        If _TargetGrid.DataSource Is Nothing Then Return
         If _TargetGrid.DataSource.Count <= 0 Then
             rrbRemove.Enabled = False
             rrbRemoveAll.Enabled = False

@@ -209,8 +209,8 @@ Public Class R_MoverUpDown
             End If
 
             ' Rebinding either grid re-evaluates only that grid's pair of buttons.
-            AddHandler _SourceGrid.DataBindingComplete, AddressOf _DataBindingSourceComplete
-            AddHandler _TargetGrid.DataBindingComplete, AddressOf _DataBindingTargetComplete
+            If _SourceGrid IsNot Nothing Then AddHandler _SourceGrid.DataBindingComplete, AddressOf _DataBindingSourceComplete
+            If _TargetGrid IsNot Nothing Then AddHandler _TargetGrid.DataBindingComplete, AddressOf _DataBindingTargetComplete
 
             ' The add buttons point down and the remove buttons point up, matching the Bottom and
             ' Top message keys.

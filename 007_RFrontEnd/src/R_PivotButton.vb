@@ -11,7 +11,7 @@ Public Class R_PivotButton
     Inherits R_RadButton
 
     Private _lShowReportWithNoData As Boolean = True
-    Private _cNodataMessage As String = ""
+    Private _cNodataMessage As String = "No data to display"
 
     Sub New()
         MyBase.New()

@@ -299,7 +299,7 @@ Partial Class R_PivotForm
         Me.btnExportPDF.R_ConductorGridSource = Nothing
         Me.btnExportPDF.R_ConductorSource = Nothing
         Me.btnExportPDF.R_DescriptionId = Nothing
-        Me.btnExportPDF.R_ResourceId = "ExportToExcel"
+        Me.btnExportPDF.R_ResourceId = Nothing
         Me.btnExportPDF.Size = New System.Drawing.Size(110, 24)
         Me.btnExportPDF.TabIndex = 3
         Me.btnExportPDF.Text = "Export To PDF"

@@ -163,6 +163,8 @@ Public Class R_PivotForm : Inherits R_FormBase
             loEx.Add(ex)
         Catch ex As Exception
             loEx.Add(ex)
+        Finally
+            If loMaintainSvc.State = CommunicationState.Faulted Then loMaintainSvc.Abort() Else loMaintainSvc.Close()
         End Try
 
         If loEx.Haserror Then
@@ -199,26 +201,30 @@ Public Class R_PivotForm : Inherits R_FormBase
     End Sub
 
     Private Sub rrbExportToExcel_Click(sender As Object, e As EventArgs) Handles rrbExportToExcel.Click
-        _ExportToExcel()
-        R_RadMessageBox.Show(GetResources("_ExportExcelCompleted"))
+        If Not String.IsNullOrEmpty(_ExportToExcel()) Then
+            R_RadMessageBox.Show(GetResources("_ExportExcelCompleted"))
+        End If
     End Sub
 
     Private Sub btnExportPDF_Click(sender As Object, e As EventArgs) Handles btnExportPDF.Click
         Dim loEx As New R_Exception
+        Dim xlAp As Microsoft.Office.Interop.Excel.Application = Nothing
         Try
-            Dim xlAp As New Microsoft.Office.Interop.Excel.Application()
+            xlAp = New Microsoft.Office.Interop.Excel.Application()
             Dim xlWb As Microsoft.Office.Interop.Excel.Workbook
 
             ' Screen updating is turned off before the workbook opens, so Excel does no redrawing
             ' during conversion.
             xlAp.ScreenUpdating = False
             Dim lcFileName As String = _ExportToExcel()
+            If String.IsNullOrEmpty(lcFileName) Then
+                Exit Try
+            End If
             xlWb = xlAp.Workbooks.Open(lcFileName + ".xls", False, False)
             ' The arguments are: PDF type, output path, standard quality, include document
             ' properties, ignore print areas, all pages, and do not open after publishing.
             xlWb.ExportAsFixedFormat(Microsoft.Office.Interop.Excel.XlFixedFormatType.xlTypePDF, lcFileName + ".pdf", Microsoft.Office.Interop.Excel.XlFixedFormatQuality.xlQualityStandard, True, True, Type.Missing, Type.Missing, False)
             xlWb.Close(False)
-            xlAp.Quit()
 
             ' The intermediate .xls is removed so only the PDF remains.
             If System.IO.File.Exists(lcFileName + ".xls") Then
@@ -228,6 +234,10 @@ Public Class R_PivotForm : Inherits R_FormBase
             R_RadMessageBox.Show(GetResources("_ExportPdfCompleted"))
         Catch ex As Exception
             loEx.Add(ex)
+        Finally
+            If xlAp IsNot Nothing Then
+                xlAp.Quit()
+            End If
         End Try
         If loEx.Haserror Then
             R_DisplayException(loEx)
@@ -614,6 +624,8 @@ Public Class R_PivotForm : Inherits R_FormBase
             loEx.Add(ex)
         Catch ex As Exception
             loEx.Add(ex)
+        Finally
+            If loMaintainSvc.State = CommunicationState.Faulted Then loMaintainSvc.Abort() Else loMaintainSvc.Close()
         End Try
 
         If loEx.Haserror Then
@@ -690,6 +702,8 @@ Public Class R_PivotForm : Inherits R_FormBase
             loEx.Add(ex)
         Catch ex As Exception
             loEx.Add(ex)
+        Finally
+            If loMaintainSvc.State = CommunicationState.Faulted Then loMaintainSvc.Abort() Else loMaintainSvc.Close()
         End Try
 
         If loEx.Haserror Then
@@ -731,6 +745,8 @@ Public Class R_PivotForm : Inherits R_FormBase
             loEx.Add(ex)
         Catch ex As Exception
             loEx.Add(ex)
+        Finally
+            If loMaintainSvc.State = CommunicationState.Faulted Then loMaintainSvc.Abort() Else loMaintainSvc.Close()
         End Try
 
         If loEx.Haserror Then

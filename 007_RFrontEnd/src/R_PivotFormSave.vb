@@ -113,6 +113,12 @@ Public Class R_PivotFormSave
             loEx.Add(loServiceException)
         Catch ex As Exception
             loEx.Add(ex)
+        Finally
+            Try
+                If loClient.State = CommunicationState.Faulted Then loClient.Abort() Else loClient.Close()
+            Catch
+                loClient.Abort()
+            End Try
         End Try
 
         If loEx.Haserror Then

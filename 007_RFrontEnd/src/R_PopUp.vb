@@ -68,11 +68,13 @@ Public Partial Class R_PopUp
         ' form's R_AccessDetail.
         Dim lcAccess As String = "A,U,D,P,V"
         Dim loEx As New R_Exception
+        Dim lLocked As Boolean = False
         Try
             If _lWithLock Then
                 ' The lock is taken before any event is raised, so handlers run with the detail
                 ' already locked.
                 CType(Me.FindForm(), R_FormBase).R_LockUnlockSubDetail(R_eLockUnlock.Lock)
+                lLocked = True
                 lcAccess = CType(Me.FindForm(), R_IFormAccess).R_AccessDetail
             End If
 
@@ -137,10 +139,11 @@ Public Partial Class R_PopUp
                     loTargetForm.ShowDialog()
                     CType(Me.FindForm(), R_FormBase).Location = loFormLocation
 
-                    ' This is the only unlock in this method, and it is reached only on the modal
-                    ' path after the dialog closes.
+                    ' On the modal path the unlock is done here, after the dialog closes; other
+                    ' exits before this point unlock in the Finally block.
                     If _lWithLock Then
                         CType(Me.FindForm(), R_FormBase).R_LockUnlockSubDetail(R_eLockUnlock.Unlock)
+                        lLocked = False
                     End If
 
                     'ditaruh di sini supaya user enggak bingung, kalau After_Open_Form mengandung message
@@ -158,6 +161,7 @@ Public Partial Class R_PopUp
                     ' and R_After_Open_Form is not raised here.
                     Me.FindForm().Enabled = False
                     loTargetForm.Show()
+                    lLocked = False
                 End If
 
             End If
@@ -165,6 +169,10 @@ Public Partial Class R_PopUp
         Catch ex As Exception
             loEx.Add(ex)
         Finally
+            If lLocked Then
+                lLocked = False
+                CType(Me.FindForm(), R_FormBase).R_LockUnlockSubDetail(R_eLockUnlock.Unlock)
+            End If
             ' Only a modal form is disposed; a form opened with Show must outlive this method.
             If _IsShowDialog Then
                 If loTargetForm IsNot Nothing Then

@@ -84,6 +84,30 @@ Public Class FormTests
         Assert.Equal({"Cancel -"}, loResults)
     End Sub
 
+    ''' <summary>A locking popup whose program supplies no form opens nothing and releases the lock it took.</summary>
+    <Fact>
+    Public Sub PopUp_WithLockButNoForm_ReleasesTheLock()
+        Dim loCalls As New List(Of String)
+
+        Ui.Run(Sub()
+                   Dim loScreen As New CustomerScreen
+                   Dim loButton As New R_PopUp With {.Name = "btnPick", .R_WithLock = True}
+                   loScreen.Controls.Add(loButton)
+                   AddHandler loScreen.R_LockUnlock, Sub(peLock As R_eLockUnlock, poEntity As Object, ByRef plSuccess As Boolean)
+                                                         loCalls.Add(peLock.ToString())
+                                                         plSuccess = True
+                                                     End Sub
+                   Using loHost As New HostForm(loScreen)
+                       loHost.Show()
+                       loScreen.R_Conductor1.R_GetEntity(New Customer With {.CCUSTOMER_ID = "C1"})
+                       loCalls.Clear()
+                       loButton.PerformClick()
+                   End Using
+               End Sub)
+
+        Assert.Equal({"Lock", "Unlock"}, loCalls)
+    End Sub
+
     <Fact>
     Public Sub Print_OpensItsTab_AndReturnsToTheScreen()
         Ui.Run(Sub()

@@ -90,7 +90,7 @@ Public Class R_PredefinedDock
                 _Conductor = value
 
             Else
-                If _Conductor IsNot Nothing Then
+                If value IsNot Nothing Then
                     MsgBox("Cannot set Conductor Source if Conductor Grid Source is set", MsgBoxStyle.Exclamation, "Warning")
                 End If
 

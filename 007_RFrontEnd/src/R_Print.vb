@@ -53,8 +53,11 @@ Public Class R_Print
                 Try
                     ' The window is keyed by "DockWindow" plus the trimmed title, so forms with
                     ' equal titles share one tab. If the window already exists it is reused, and
-                    ' the new form instance is neither shown nor initialized.
+                    ' the new form instance is disposed without being shown or initialized.
                     loDoc = loRadDock.DockWindows("DockWindow" + lctitle.Trim())
+                    If Not loDoc.Controls.Contains(loFormTarget) Then
+                        loFormTarget.Dispose()
+                    End If
                 Catch ex As Collections.Generic.KeyNotFoundException
                     loDoc = New R_DocumentWindow()
                     loDoc.Name = "DockWindow" + lctitle.Trim()

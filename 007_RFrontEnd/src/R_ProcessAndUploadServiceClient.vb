@@ -50,16 +50,17 @@ Public Class R_ProcessAndUploadServiceClient
     End Function
 
     ''' <summary>
-    ''' A ProtocolException from the end call is discarded, so callers and the completed event
-    ''' see that run as finished without error. Any other exception goes back to the caller.
+    ''' A ProtocolException from the end call is rethrown, so callers and the completed event
+    ''' see that run as failed. Any other exception goes back to the caller as well.
     ''' </summary>
     <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)> _
     Public Sub EndSvc_R_ProcessData(ByVal result As System.IAsyncResult) Implements R_FrontEnd.AsynchSpace.IR_ProcessAndUploadService.EndSvc_R_ProcessData
-        ' The ProtocolException catch must stay above the general one, or the general catch
-        ' would take it and rethrow it.
+        ' The ProtocolException catch stays above the general one and rethrows it with its
+        ' original stack trace.
         Try
             MyBase.Channel.EndSvc_R_ProcessData(result)
         Catch ex As System.ServiceModel.ProtocolException
+            Throw
         Catch ex As Exception
             Throw ex
         End Try

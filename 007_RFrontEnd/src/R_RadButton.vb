@@ -36,7 +36,7 @@ Public Class R_RadButton
             If _ConductorGrid Is Nothing Then
                 _Conductor = value
             Else
-                If Not (_Conductor Is Nothing) Then
+                If Not (value Is Nothing) Then
                     MsgBox("Cannot set Conductor Source if Conductor Grid Source is set", MsgBoxStyle.Exclamation, "Warning")
                 End If
             End If
@@ -52,7 +52,7 @@ Public Class R_RadButton
             If _Conductor Is Nothing Then
                 _ConductorGrid = value
             Else
-                If Not (_ConductorGrid Is Nothing) Then
+                If Not (value Is Nothing) Then
                     MsgBox("Cannot set Conductor Grid Source if Conductor Source is set", MsgBoxStyle.Exclamation, "Warning")
                 End If
             End If
@@ -415,6 +415,7 @@ Public Class R_RadButton
         Set(value As String)
             If String.IsNullOrWhiteSpace(value) Then
                 MsgBox("R_RadButton - Please fill at least 1 Access (A,U,D,P,V)", MsgBoxStyle.Exclamation, "Warning")
+                value = If(value, String.Empty)
                 _HasError = True
             Else
                 Dim lc_Temp() = {"A", "U", "D", "P", "V"}

@@ -32,7 +32,7 @@ Public Class R_RadColorBox
             If _ConductorGrid Is Nothing Then
                 _Conductor = value
             Else
-                If _Conductor IsNot Nothing Then
+                If value IsNot Nothing Then
                     MsgBox("Cannot set Conductor Source if Conductor Grid Source is set", MsgBoxStyle.Exclamation, "Warning")
                 End If
             End If

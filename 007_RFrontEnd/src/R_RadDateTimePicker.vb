@@ -46,7 +46,7 @@ Public Class R_RadDateTimePicker
             If _ConductorGrid Is Nothing Then
                 _Conductor = value
             Else
-                If _Conductor IsNot Nothing Then
+                If value IsNot Nothing Then
                     MsgBox("Cannot set Conductor Source if Conductor Grid Source is set", MsgBoxStyle.Exclamation, "Warning")
                 End If
             End If
@@ -64,7 +64,7 @@ Public Class R_RadDateTimePicker
             If _Conductor Is Nothing Then
                 _ConductorGrid = value
             Else
-                If _ConductorGrid IsNot Nothing Then
+                If value IsNot Nothing Then
                     MsgBox("Cannot set Conductor Grid Source if Conductor Source is set", MsgBoxStyle.Exclamation, "Warning")
                 End If
             End If

@@ -86,12 +86,12 @@ Public Class R_RadGridUnbound
 
         _RaiseServiceGetListRecord(poEntity, loResult)
 
-        _createColumn(loResult)
-
         ' A service that returns Nothing is reported as error EFC043.
         If loResult Is Nothing Then
             Throw New Exception(R_ExternalException.R_GetClassError("EFC043", "", "", "").ErrDescp)
         End If
+
+        _createColumn(loResult)
 
         For Each loTempResult As Object In CType(loResult, IEnumerable)
 
@@ -102,7 +102,7 @@ Public Class R_RadGridUnbound
             For Each lopropertyDesc As System.ComponentModel.PropertyDescriptor In lopropertyinfo
                 ' ExtensionData is skipped here and in _createColumn so that values and columns
                 ' stay aligned.
-                If lopropertyDesc.Name <> "ExtensionData" Then
+                If lopropertyDesc.Name <> "ExtensionData" AndAlso Columns.Any(Function(x) x.Name = lopropertyDesc.Name) Then
                     Dim loValue As String = ""
 
                     loValue = lopropertyDesc.Name
@@ -114,9 +114,8 @@ Public Class R_RadGridUnbound
                 End If
             Next
             ' Values are added by position, so each one lands in the column at the same index.
-            ' This holds only while every property except ExtensionData has one of the column
-            ' types built in _createColumn and both property lists keep the same order. Any other
-            ' property type shifts the values after it into the wrong columns.
+            ' Properties without a column add no value, so this holds while both property lists
+            ' keep the same order.
             Rows.Add(loSetData.ToArray)
 
         Next
@@ -187,8 +186,8 @@ Public Class R_RadGridUnbound
                 loBelowData = CType(Rows(dropRowIndex), GridViewDataRowInfo)
             Else
                 ' In Down mode the drop index can equal Rows.Count when dropping on the lower half
-                ' of the last row. Checking the hit row first avoids reading past the end.
-                If CType(CType(e, Telerik.WinControls.RadDragDropEventArgs).HitTarget, Telerik.WinControls.UI.GridDataRowElement).RowInfo.Index + 1 = Rows.Count Then
+                ' of the last row. Checking the drop index first avoids reading past the end.
+                If dropRowIndex = Rows.Count Then
                     loBelowData = Nothing
                 Else
                     loBelowData = CType(Rows(dropRowIndex), GridViewDataRowInfo)

@@ -117,7 +117,7 @@ Partial Public Class R_RadGridView
                     ' For a navigator grid, an empty result empties the conductor entity, and
                     ' having no current row clears it. Without a conductor, error EFC022 is
                     ' shown.
-                    If loResult.count <= 0 Then
+                    If loResult Is Nothing OrElse loResult.count <= 0 Then
                         _Conductor.R_EmptyEntity()
                     End If
                     If CurrentRow Is Nothing Then
@@ -307,7 +307,7 @@ Partial Public Class R_RadGridView
 
     Private Function _GetResources(ByVal pcResourceId As String) As String
         Dim loException As New R_Exception
-        Dim lcResult As String
+        Dim lcResult As String = Nothing
 
         Dim lcResourceName As String
         Dim loResourceDummy As Type
@@ -332,6 +332,8 @@ Partial Public Class R_RadGridView
             loResourceManager = New ResourceManager(lcResourceName & "." & lcResourceKey, loResourceDummy.Assembly)
 
             loResourceManager.IgnoreCase = True
+            ' The key is trimmed and looked up ignoring case, in the current UI culture.
+            lcResult = loResourceManager.GetString(pcResourceId.Trim(), loCultureInfo)
         Catch ex As System.Resources.MissingManifestResourceException
             Exit Try
         Catch ex As Exception
@@ -341,8 +343,6 @@ Partial Public Class R_RadGridView
         If loException.Haserror Then
             _oForm.R_DisplayException(loException)
         End If
-        ' The key is trimmed and looked up ignoring case, in the current UI culture.
-        lcResult = loResourceManager.GetString(pcResourceId.Trim(), loCultureInfo)
         Return lcResult
     End Function
 

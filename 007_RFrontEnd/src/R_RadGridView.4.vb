@@ -263,7 +263,7 @@ Partial Public Class R_RadGridView
                         End If
                     ElseIf TypeOf sender Is RadTextBoxEditorElement Then
                         ' From a text box editor, Down moves to the next row directly.
-                        Me.CurrentRow = Me.Rows(Me.CurrentRow.Index + 1)
+                        Me.GridNavigator.SelectNextRow(1)
                     End If
 
 
@@ -272,7 +272,7 @@ Partial Public Class R_RadGridView
 
                     ' The first row gets the same hand-raised validation as the last row gets
                     ' for Down.
-                    If Me.CurrentRow.Index = 0 And Me.CurrentRow.GetType.Equals(GetType(Telerik.WinControls.UI.GridViewDataRowInfo)) = True Then
+                    If Me.GridNavigator.IsFirstRow(Me.CurrentRow) = True And Me.CurrentRow.GetType.Equals(GetType(Telerik.WinControls.UI.GridViewDataRowInfo)) = True Then
                         Dim e1 As RowValidatingEventArgs = New RowValidatingEventArgs(Me.CurrentRow)
                         Dim e2 As RowValidatedEventArgs = New RowValidatedEventArgs(Me.CurrentRow)
 
@@ -282,7 +282,7 @@ Partial Public Class R_RadGridView
                             Me.CurrentRow.InvalidateRow()
                         End If
                     ElseIf TypeOf sender Is RadTextBoxEditorElement Then
-                        Me.CurrentRow = Me.Rows(Me.CurrentRow.Index - 1)
+                        Me.GridNavigator.SelectPreviousRow(1)
                     End If
                 End If
             End If

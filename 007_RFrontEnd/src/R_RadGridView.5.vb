@@ -372,7 +372,7 @@ Partial Public Class R_RadGridView
 
                                 If e.Row.GetType.Equals(GetType(GridViewNewRowInfo)) Then
                                 Else
-                                    If e.Row.GetType.Equals(GetType(GridViewDataRowInfo)) Then
+                                    If e.Row.GetType.Equals(GetType(GridViewDataRowInfo)) Or e.Row.GetType.Equals(GetType(GridViewHierarchyRowInfo)) Then
                                         Try
                                             Dim loLock As Boolean = False
                                             Dim loDataForLock As Object = Nothing
@@ -553,7 +553,9 @@ Partial Public Class R_RadGridView
                                                         End If
                                                     Else
                                                         If Not .R_FindWithLock Then
-                                                            .R_LockUnlockSub(R_eLockUnlock.Unlock, DirectCast(R_Utility.Clone(e.CurrentRow.DataBoundItem), Object), loFindLock)
+                                                            If e.OldRow IsNot Nothing AndAlso e.OldRow.DataBoundItem IsNot Nothing Then
+                                                                .R_LockUnlockSub(R_eLockUnlock.Unlock, DirectCast(R_Utility.Clone(e.OldRow.DataBoundItem), Object), loFindLock)
+                                                            End If
                                                             .R_SetAlreadyLocked(False)
                                                         End If
                                                     End If

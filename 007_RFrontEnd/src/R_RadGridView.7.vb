@@ -178,7 +178,7 @@ Partial Public Class R_RadGridView
                                     Try
                                         Dim llRtn As Boolean = False
                                         Dim lcValueForUnlock As Object = Nothing
-                                        lcValueForUnlock = R_Utility.Clone(e.Rows(0).DataBoundItem)
+                                        lcValueForUnlock = lcValueGridBeforeDelete
                                         .R_LockUnlockSub(R_eLockUnlock.Unlock, lcValueForUnlock, llRtn)
 
                                         .R_SetAlreadyLocked(False)
@@ -233,7 +233,7 @@ Partial Public Class R_RadGridView
 
                 'Special case: when the children  redorw is removed, refresh currentrow.
                 'then the children grid empty.
-                If Me.CurrentRow.RowElementType.Name = "GridNewRowElement" And CType(Me.DataSource, BindingSource).Count = 0 Then
+                If Me.CurrentRow IsNot Nothing AndAlso (Me.CurrentRow.RowElementType.Name = "GridNewRowElement" And CType(Me.DataSource, BindingSource).Count = 0) Then
                     ' When only the new-row placeholder is left and the binding source is empty,
                     ' the current row is cleared so the empty child grid has no current row.
                     Me.CurrentRow = Nothing

@@ -630,7 +630,7 @@ Partial Public Class R_RadGridView
 
                                 Else
                                     'Agar tidak Unlock ketika Cancel dan data belom exists
-                                    If Me.CurrentRow.GetType.Equals(GetType(GridViewNewRowInfo)) Then
+                                    If Me.CurrentRow Is Nothing OrElse Me.CurrentRow.GetType.Equals(GetType(GridViewNewRowInfo)) Then
                                     ElseIf Me.CurrentRow.GetType.Equals(GetType(GridViewDataRowInfo)) Then
                                         Try
                                             Dim llUnlocked As Boolean = False

@@ -102,7 +102,7 @@ Partial Public MustInherit Class R_RadGridViewBase
         End Try
 
         ' Errors are gathered first and shown once through the owning form after the try block.
-        If lcErr.Haserror Then
+        If lcErr.Haserror AndAlso _FormOwner IsNot Nothing Then
             _FormOwner.R_DisplayException(lcErr)
         End If
     End Sub

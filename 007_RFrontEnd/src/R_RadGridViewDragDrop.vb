@@ -221,7 +221,7 @@ Partial Public Class R_RadGridViewDragDrop
             Dim loSourceBindingList As IList = DirectCast(loSourceGrid.DataSource, IList)
 
             loSourceBindingList.Remove(lrowTemp.DataBoundItem)
-            loTargetBindingList.Add(lrowTemp.DataBoundItem)
+            loTargetBindingList.Insert(lnIndex, lrowTemp.DataBoundItem)
 
 
             'Updating Object
@@ -264,7 +264,6 @@ Partial Public Class R_RadGridViewDragDrop
 
             End If
 
-            lnIndex += 1
         Next
 
         loSourceGrid.EndUpdate(True)
@@ -411,7 +410,7 @@ Partial Public Class R_RadGridViewDragDrop
     End Sub
 
     Private Sub R_RadGridViewDragDrop_FilterChanging(sender As Object, e As Telerik.WinControls.UI.GridViewCollectionChangingEventArgs) Handles Me.FilterChanging
-        If e.OldStartingIndex = -1 And DirectCast(sender, R_RadGridViewDragDrop).CurrentRow.Index = 0 Then
+        If e.OldStartingIndex = -1 AndAlso DirectCast(sender, R_RadGridViewDragDrop).CurrentRow IsNot Nothing AndAlso DirectCast(sender, R_RadGridViewDragDrop).CurrentRow.Index = 0 Then
             DirectCast(sender, R_RadGridViewDragDrop).ClearSelection()
         End If
     End Sub
@@ -521,13 +520,13 @@ Partial Public Class R_RadGridViewDragDrop
             Dim targetGrid As R_RadGridViewDragDrop = Nothing
 
             If TypeOf e.HitTarget Is GridDataRowElement Then
-                targetGrid = DirectCast(DirectCast(e.HitTarget, GridDataRowElement).ElementTree.Control, R_RadGridViewDragDrop)
+                targetGrid = TryCast(DirectCast(e.HitTarget, GridDataRowElement).ElementTree.Control, R_RadGridViewDragDrop)
 
             ElseIf TypeOf e.HitTarget Is GridTableElement Then
-                targetGrid = DirectCast(DirectCast(e.HitTarget, GridTableElement).ElementTree.Control, R_RadGridViewDragDrop)
+                targetGrid = TryCast(DirectCast(e.HitTarget, GridTableElement).ElementTree.Control, R_RadGridViewDragDrop)
 
             ElseIf TypeOf e.HitTarget Is GridSummaryRowElement Then
-                targetGrid = DirectCast(DirectCast(e.HitTarget, GridSummaryRowElement).ElementTree.Control, R_RadGridViewDragDrop)
+                targetGrid = TryCast(DirectCast(e.HitTarget, GridSummaryRowElement).ElementTree.Control, R_RadGridViewDragDrop)
             End If
 
             If targetGrid IsNot Nothing Then
@@ -535,6 +534,9 @@ Partial Public Class R_RadGridViewDragDrop
                     e.CanDrop = False
                     Return
                 End If
+            Else
+                e.CanDrop = False
+                Return
             End If
 
             e.CanDrop = TypeOf e.HitTarget Is GridDataRowElement Or

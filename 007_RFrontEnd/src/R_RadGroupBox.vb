@@ -47,7 +47,7 @@ Partial Public Class R_RadGroupBox
             ' Conductor and grid sources are mutually exclusive. While a grid source is set, this
             ' assignment is dropped.
             If _ConductorGrid IsNot Nothing Then
-                If _Conductor IsNot Nothing Then
+                If value IsNot Nothing Then
                     MsgBox("Cannot set Conductor Source if Conductor Grid Source is set", MsgBoxStyle.Exclamation, "Warning")
                 End If
             Else
@@ -68,7 +68,7 @@ Partial Public Class R_RadGroupBox
             ' Mirror of the rule above: while a conductor source is set, this assignment is
             ' dropped.
             If _Conductor IsNot Nothing Then
-                If _ConductorGrid IsNot Nothing Then
+                If value IsNot Nothing Then
                     MsgBox("Cannot set Conductor Grid Source if Conductor Source is set", MsgBoxStyle.Exclamation, "Warning")
                 End If
             Else

@@ -48,7 +48,8 @@ Friend Module R_RadItemExt
                     loRm = New Resources.ResourceManager(lcNameSpace & "." & lcCulture, loType.Assembly)
                     ' The key is trimmed and matched without regard to case.
                     loRm.IgnoreCase = True
-                    poControl.Text = loRm.GetString(lcCaption.Trim, lcCultureInfo)
+                    Dim lcText As String = loRm.GetString(lcCaption.Trim, lcCultureInfo)
+                    If lcText IsNot Nothing Then poControl.Text = lcText
                 End If
             End If
         Catch ex As Resources.MissingManifestResourceException

@@ -30,11 +30,11 @@ Partial Public Class R_RadListView
         End Get
         Set(ByVal value As R_Conductor)
             ' A value is stored only while no grid conductor is set. Otherwise the assignment is
-            ' dropped, and the warning shows only if a conductor was already stored.
+            ' dropped, and the warning shows when a conductor was being assigned.
             If _ConductorGrid Is Nothing Then
                 _Conductor = value
             Else
-                If Not _Conductor Is Nothing Then
+                If Not value Is Nothing Then
                     MsgBox("Cannot set Conductor Source if Conductor Grid Source is set", MsgBoxStyle.Exclamation, "Warning")
                 End If
             End If
@@ -52,7 +52,7 @@ Partial Public Class R_RadListView
             If _Conductor Is Nothing Then
                 _ConductorGrid = value
             Else
-                If Not _ConductorGrid Is Nothing Then
+                If Not value Is Nothing Then
                     MsgBox("Cannot set Conductor Grid Source if Conductor Source is set", MsgBoxStyle.Exclamation, "Warning")
                 End If
             End If
@@ -348,11 +348,14 @@ Partial Public Class R_RadListView
         Dim loSourceItem As IList = poSourceListView.DataSource
 
         ' A negative index leaves both lists untouched. Otherwise the items go in consecutively,
-        ' e.g. index 2 with three items places them at 2, 3 and 4.
+        ' e.g. index 2 with three items places them at 2, 3 and 4. Within one list, the index is
+        ' shifted back for each item removed ahead of it.
         If piInsertIndex > -1 Then
             For i As Integer = 0 To poSelected.Count - 1
                 Dim loSelected As ListViewDataItem = poSelected(i)
+                Dim liRemoveIndex As Integer = loSourceItem.IndexOf(loSelected.DataBoundItem)
                 loSourceItem.Remove(loSelected.DataBoundItem)
+                If loSourceItem Is loTargetItem AndAlso liRemoveIndex > -1 AndAlso liRemoveIndex < piInsertIndex Then piInsertIndex -= 1
                 loTargetItem.Insert(piInsertIndex, loSelected.DataBoundItem)
                 piInsertIndex += 1
             Next
@@ -361,6 +364,7 @@ Partial Public Class R_RadListView
 
     Private Sub DragDropService_PreviewDragDrop(ByVal sender As Object, ByVal e As RadDropEventArgs)
         Dim loException As New R_Common.R_Exception
+        Dim llBeginUpdate As Boolean = False
         Try
             Dim loRow As GridDataRowElement = TryCast(e.HitTarget, GridDataRowElement)
             Dim loTable As GridTableElement = TryCast(e.HitTarget, GridTableElement)
@@ -434,6 +438,7 @@ Partial Public Class R_RadListView
                     ' The grid update is closed again in Finally, including when a handler cancels
                     ' and Return leaves the Try.
                     Me._RadGridView.BeginUpdate()
+                    llBeginUpdate = True
 
                     Dim loSourceListView As R_RadListView = CType(CType(CType(TryCast(sender, ListViewDragDropService).Owner, RadElement).ElementTree, RadElementTree).Control, R_RadListView)
                     Dim loSelected As List(Of ListViewDataItem) = loSourceListView.SelectedItems.ToList
@@ -467,7 +472,6 @@ Partial Public Class R_RadListView
                             RaiseEvent R_AfterMoveItem(_RadGridView, loSourceListView)
                         End If
                     End If
-                    Me._RadGridView.EndUpdate(True)
 
                 Else
                     e.Handled = False
@@ -554,6 +558,7 @@ Partial Public Class R_RadListView
                     e.Handled = True
 
                     Me._RadGridView.BeginUpdate()
+                    llBeginUpdate = True
 
                     Dim loSourceListView As R_RadListView = CType(CType(CType(TryCast(sender, ListViewDragDropService).Owner, RadElement).ElementTree, RadElementTree).Control, R_RadListView)
                     Dim loTargetItem As ListViewDataItem = loSourceListView.SelectedItem
@@ -613,7 +618,7 @@ Partial Public Class R_RadListView
         Catch ex As Exception
             loException.Add(ex)
         Finally
-            If Not Me._RadGridView Is Nothing Then Me._RadGridView.EndUpdate(True)
+            If llBeginUpdate Then Me._RadGridView.EndUpdate(True)
         End Try
 
         If loException.Haserror Then
@@ -741,6 +746,10 @@ Partial Public Class R_RadListView
             ' therefore name the list as target and the grid as source.
             If Not loDetail Is Nothing Then loSourceListView = TryCast(CType(CType(CType(loDetail, DetailListViewElement).ViewElement, RadElement).ElementTree, RadElementTree).Control, R_RadListView)
             If Not loDetailCell Is Nothing Then loSourceListView = TryCast(CType(CType(loDetailCell.RowElement.Data.Owner, RadElement).ElementTree, RadElementTree).Control, R_RadListView)
+
+            ' Every list linked to this grid attaches its own handler. Only the list under the
+            ' cursor handles the drop.
+            If Not loSourceListView Is Nothing AndAlso Me.Name <> loSourceListView.Name Then Exit Sub
 
             Dim loArg As New R_SwapItemEventArgs(loSourceListView, Me._RadGridView)
 

@@ -51,6 +51,25 @@ Public Class DragDropTests
                End Sub)
     End Sub
 
+    ''' <summary>Two customers dropped onto the last one of the same list land before it, and none is lost.</summary>
+    <Fact>
+    Public Sub ListView_TwoCustomersMovedDownTheSameList_LandBeforeTheDropRow()
+        Ui.Run(Sub()
+                   Using loScreen As R_FormBase = _Screen()
+                       Dim loList As R_RadListView = _List(loScreen, "lvOrder", 10, R_eListViewDragDropMode.Move, "Ann", "Bob", "Cid", "Dan")
+                       loList.MultiSelect = True
+                       loScreen.Show()
+                       Ui.Pump()
+                       Dim loView As ListView = loList.Controls.OfType(Of ListView)().Single()
+
+                       ' Mono's list widens the selection while the button is held, so Ann and Bob are chosen just before the drop.
+                       Ui.Drag(_RowPoint(loList, 0), _RowPoint(loList, 3), Sub() Array.ForEach({0, 1, 2, 3}, Sub(x) loView.Items(x).Selected = (x < 2)))
+
+                       Assert.Equal("Cid,Ann,Bob,Dan", _Names(loList))
+                   End Using
+               End Sub)
+    End Sub
+
     ''' <summary>In swap mode, a customer dropped on another of the same list changes places with it.</summary>
     <Fact>
     Public Sub ListView_SwapMode_ExchangesTwoCustomers()

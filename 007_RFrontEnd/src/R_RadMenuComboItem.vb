@@ -45,7 +45,7 @@ Public Class R_RadMenuComboItem
 			If _ConductorGrid Is Nothing Then
 				_Conductor = value
 			Else
-				If Not _Conductor Is Nothing Then
+				If Not value Is Nothing Then
 					MsgBox("Cannot set Conductor Source if Conductor Grid Source is set", MsgBoxStyle.Exclamation, "Warning")
 				End If
 			End If
@@ -62,7 +62,7 @@ Public Class R_RadMenuComboItem
 			If _Conductor Is Nothing Then
 				_ConductorGrid = value
 			Else
-				If Not _ConductorGrid Is Nothing Then
+				If Not value Is Nothing Then
 					MsgBox("Cannot set Conductor Grid Source if Conductor Source is set", MsgBoxStyle.Exclamation, "Warning")
 				End If
 			End If

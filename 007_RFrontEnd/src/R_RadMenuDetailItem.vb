@@ -109,12 +109,12 @@ Public Class R_RadMenuDetailItem
             lcAccessType = CType(R_FormParent, R_IFormAccess).R_AccessDetail
 
             ' Handlers supply the target form and its parameter ByRef. If none sets loForm, no
-            ' window opens, though the parent may already be locked.
+            ' window opens and the parent is not locked.
             RaiseEvent R_Before_Open_Form(loForm, loParam)
             RaiseEvent R_Access_Detail_Form(lcAccessType)
 
-            ' Any access other than "V" locks the parent's sub-detail.
-            If lcAccessType <> "V" Then
+            ' Any access other than "V" locks the parent's sub-detail when a detail form opens.
+            If lcAccessType <> "V" AndAlso loForm IsNot Nothing Then
                 R_FormParent.R_LockUnlockSubDetail(R_eLockUnlock.Lock)
             End If
 
@@ -135,12 +135,12 @@ Public Class R_RadMenuDetailItem
                 _CreateDocumentWindow(loForm, loWindows, loParam)
 
                 R_FormParent.Enabled = False
-
-                R_FormParent.ResumeLayout(True)
             End If
 
         Catch ex As Exception
             loEx.Add(ex)
+        Finally
+            R_FormParent.ResumeLayout(True)
         End Try
         ' Rethrows to the caller. From a click, the caller shows the errors on the parent form.
         loEx.ThrowExceptionIfErrors()

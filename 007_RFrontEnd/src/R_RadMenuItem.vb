@@ -72,7 +72,7 @@ Public Class R_RadMenuItem
             If _ConductorGrid Is Nothing Then
                 _Conductor = value
             Else
-                If _Conductor Is Nothing Then
+                If value Is Nothing Then
                 Else
                     MsgBox("Cannot set Conductor Source if Conductor Grid Source is set", MsgBoxStyle.Exclamation, "Warning")
                 End If
@@ -90,7 +90,7 @@ Public Class R_RadMenuItem
             If _Conductor Is Nothing Then
                 _ConductorGrid = value
             Else
-                If _ConductorGrid Is Nothing Then
+                If value Is Nothing Then
                 Else
                     MsgBox("Cannot set Conductor Grid Source if Conductor Source is set", MsgBoxStyle.Exclamation, "Warning")
                 End If

@@ -72,14 +72,16 @@ Public Class R_RadMenuPopupItem
         ' the parent form's R_AccessDetail.
         Dim lcAccess As String = "A,U,D,P,V"
         Dim loException As New R_Common.R_Exception
+        Dim llLocked As Boolean = False
 
         Try
             _ClosePopupDropDownButton()
 
-            ' The parent's sub-detail is locked before any event is raised. It is unlocked only in
-            ' the modal path below.
+            ' The parent's sub-detail is locked before any event is raised. It is unlocked when the
+            ' child closes, or at the end of this method if no child opens.
             If _lWithLock Then
                 R_FormParent.R_LockUnlockSubDetail(R_eLockUnlock.Lock)
+                llLocked = True
                 lcAccess = CType(R_FormParent, R_IFormAccess).R_AccessDetail
             End If
 
@@ -105,7 +107,8 @@ Public Class R_RadMenuPopupItem
                     ' ShowDialog blocks until the child closes. Only then does the unlock run, and
                     ' R_After_Open_Form is raised only for an OK or Cancel result.
                     CType(loChild, Form).ShowDialog()
-                    If _lWithLock Then
+                    If llLocked Then
+                        llLocked = False
                         R_FormParent.R_LockUnlockSubDetail(R_eLockUnlock.Unlock)
                     End If
                     With R_FormParent
@@ -118,7 +121,11 @@ Public Class R_RadMenuPopupItem
                     ' In the modeless path the parent stays disabled; nothing in this method
                     ' re-enables it.
                     R_FormParent.Enabled = False
+                    If llLocked Then
+                        AddHandler CType(loChild, Form).FormClosed, Sub(s, ev) R_FormParent.R_LockUnlockSubDetail(R_eLockUnlock.Unlock)
+                    End If
                     CType(loChild, Form).Show()
+                    llLocked = False
                 End If
             End If
 
@@ -127,6 +134,14 @@ Public Class R_RadMenuPopupItem
             ' of propagating to the menu.
             loException.Add(ex)
         End Try
+
+        If llLocked Then
+            Try
+                R_FormParent.R_LockUnlockSubDetail(R_eLockUnlock.Unlock)
+            Catch ex As Exception
+                loException.Add(ex)
+            End Try
+        End If
 
         If loException.Haserror Then
             R_FormParent.R_DisplayException(loException)

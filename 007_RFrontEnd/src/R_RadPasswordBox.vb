@@ -9,6 +9,7 @@ Public Class R_RadPasswordBox
     Inherits R_RadTextBox
 
     Dim buttonElement As New RadButtonElement
+    Dim eyeThumb As Image
     Public Sub New()
         With buttonElement
             .Size = New Size(20, 20)
@@ -45,7 +46,7 @@ Public Class R_RadPasswordBox
         ' Text is normally empty at construction, so the icon usually appears later, through the
         ' text handlers.
         If Not String.IsNullOrWhiteSpace(txtBox.Text) Then
-            buttonElement.Image = My.Resources.eyeICON.GetThumbnailImage(18, 18, Nothing, Nothing)
+            buttonElement.Image = EyeImage()
         End If
     End Sub
 
@@ -57,7 +58,7 @@ Public Class R_RadPasswordBox
         ' Any character, even a space, shows the icon here, while TextChanging hides it for
         ' whitespace-only text.
         If DirectCast(sender, RadTextBoxItem).Text.Count > 0 Then
-            buttonElement.Image = My.Resources.eyeICON.GetThumbnailImage(18, 18, Nothing, Nothing)
+            buttonElement.Image = EyeImage()
         Else
             buttonElement.Image = Nothing
         End If
@@ -67,9 +68,18 @@ Public Class R_RadPasswordBox
         Me.PasswordChar = "•"c
     End Sub
 
+    Private Function EyeImage() As Image
+        If eyeThumb Is Nothing Then
+            Using src = My.Resources.eyeICON
+                eyeThumb = src.GetThumbnailImage(18, 18, Nothing, Nothing)
+            End Using
+        End If
+        Return eyeThumb
+    End Function
+
     Private Sub R_RadPasswordBox_TextChanging(sender As Object, e As TextChangingEventArgs) Handles Me.TextChanging
         If Not String.IsNullOrWhiteSpace(e.NewValue) Then
-            buttonElement.Image = My.Resources.eyeICON.GetThumbnailImage(18, 18, Nothing, Nothing)
+            buttonElement.Image = EyeImage()
         Else
             buttonElement.Image = Nothing
         End If

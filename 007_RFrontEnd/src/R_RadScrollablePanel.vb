@@ -53,7 +53,7 @@ Public Class R_RadScrollablePanel
             If _ConductorGrid Is Nothing Then
                 _Conductor = value
             Else
-                If Not _Conductor Is Nothing Then
+                If Not value Is Nothing Then
                     MsgBox("Cannot set Conductor Source if Conductor Grid Source is set", MsgBoxStyle.Exclamation, "Warning")
                 End If
             End If
@@ -66,12 +66,12 @@ Public Class R_RadScrollablePanel
     <Category("Sollania Conductor Source")>
     Public Property R_ConductorGridSource() As R_ConductorGrid Implements R_IEnableConductor.R_ConductorGridSource
         Set(ByVal value As R_ConductorGrid)
-            ' While a conductor is held, the grid value is dropped; the warning needs both to be
-            ' set.
+            ' While a conductor is held, the grid value is dropped; the warning shows when the new
+            ' value is set.
             If _Conductor Is Nothing Then
                 _ConductorGrid = value
             Else
-                If Not _ConductorGrid Is Nothing Then
+                If Not value Is Nothing Then
                     MsgBox("Cannot set Conductor Grid Source if Conductor Source is set", MsgBoxStyle.Exclamation, "Warning")
                 End If
             End If

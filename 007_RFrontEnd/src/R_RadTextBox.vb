@@ -47,7 +47,7 @@ Public Class R_RadTextBox
             If _ConductorGrid Is Nothing Then
                 _Conductor = Value
             Else
-                If _Conductor IsNot Nothing Then
+                If Value IsNot Nothing Then
                     MsgBox("Cannot set Conductor Source if Conductor Grid Source is set", MsgBoxStyle.Exclamation, "Warning")
                 Else
 
@@ -67,7 +67,7 @@ Public Class R_RadTextBox
             If _Conductor Is Nothing Then
                 _ConductorGrid = Value
             Else
-                If _ConductorGrid IsNot Nothing Then
+                If Value IsNot Nothing Then
                     MsgBox("Cannot set Conductor Grid Source if Conductor Source is set", MsgBoxStyle.Exclamation, "Warning")
                 Else
 

@@ -30,11 +30,11 @@ Partial Public Class R_RadToggleButton
         End Get
         Set(ByVal value As R_Conductor)
             ' The value is stored only while no grid source is held. Otherwise it is dropped, and
-            ' a warning shows only if a conductor source is also held.
+            ' a warning shows if the new value is not empty.
             If _ConductorGrid Is Nothing Then
                 _Conductor = value
             Else
-                If _Conductor IsNot Nothing Then
+                If value IsNot Nothing Then
                     MsgBox("Cannot set Conductor Source if Conductor Grid Source is set", MsgBoxStyle.Exclamation, "Warning")
                 End If
             End If
@@ -52,7 +52,7 @@ Partial Public Class R_RadToggleButton
             If _Conductor Is Nothing Then
                 _ConductorGrid = value
             Else
-                If _ConductorGrid IsNot Nothing Then
+                If value IsNot Nothing Then
                     MsgBox("Cannot set Conductor Grid Source if Conductor Source is set", MsgBoxStyle.Exclamation, "Warning")
                 End If
             End If

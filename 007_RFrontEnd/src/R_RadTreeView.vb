@@ -31,11 +31,11 @@ Partial Public Class R_RadTreeView
         End Get
         Set(ByVal value As R_Conductor)
             ' The value is stored only while no grid source is held. Otherwise it is dropped, and
-            ' a warning shows only if a conductor source is also held.
+            ' a warning shows if a non-empty value was given.
             If _ConductorGrid Is Nothing Then
                 _Conductor = value
             Else
-                If _Conductor IsNot Nothing Then
+                If value IsNot Nothing Then
                     MsgBox("Cannot set Conductor Source if Conductor Grid Source is set", MsgBoxStyle.Exclamation, "Warning")
                 End If
             End If
@@ -53,7 +53,7 @@ Partial Public Class R_RadTreeView
             If _Conductor Is Nothing Then
                 _ConductorGrid = value
             Else
-                If _ConductorGrid IsNot Nothing Then
+                If value IsNot Nothing Then
                     MsgBox("Cannot set Conductor Grid Source if Conductor Source is set", MsgBoxStyle.Exclamation, "Warning")
                 End If
             End If

@@ -189,10 +189,10 @@ Public Class R_RoomButton
     Public Sub SetSizeAndLocation(poRoomProperties As R_RoomProperties)
         Me.Left = Integer.Parse(poRoomProperties.Left, _EnCultureInfo)
         Me.Top = Integer.Parse(poRoomProperties.Top, _EnCultureInfo)
+        Me.R_RoomStatusDirection = CInt(poRoomProperties.RoomDirection)
         Me.Width = Integer.Parse(poRoomProperties.Width, _EnCultureInfo)
         Me.Height = Integer.Parse(poRoomProperties.Height, _EnCultureInfo)
-        Me.R_RoomNumber = Integer.Parse(poRoomProperties.RoomNumber)
-        Me.R_RoomStatusDirection = CInt(poRoomProperties.RoomDirection)
+        Me.R_RoomNumber = poRoomProperties.RoomNumber
     End Sub
 #End Region
 
@@ -443,6 +443,7 @@ Public Class R_RoomButton
         ' Maintenance hides every status icon except smoking, connecting and disability, and the
         ' tooltip then lists only the status and those three.
         Dim llMaintenance As Boolean = True
+        Dim llDirty, llInspected, llWarning, llExpectedArrival, llDueOut, llDiscrepancy, llExtraBed, llSmoking, llConnecting, llDisability As Boolean
 
         If Me.R_RoomStatus = eRoomStatus.Maintenance Then
             llMaintenance = False
@@ -455,22 +456,25 @@ Public Class R_RoomButton
             ' The clean or dirty icon shows only for Vacant, Occupied and House_Use.
             If Me.R_RoomStatus = eRoomStatus.Vacant Or Me.R_RoomStatus = eRoomStatus.Occupied Or Me.R_RoomStatus = eRoomStatus.House_Use Then
                 pnlDirty.Visible = True
+                llDirty = True
             End If
 
             pnlInspected.Visible = False
 
-            ' This reads pnlDirty.Visible, so the dirty check above must run first. Inspection
+            ' This reads llDirty, so the dirty check above must run first. Inspection
             ' shows only on a clean room whose status is not None.
             If (Me.R_RoomStatus = eRoomStatus.Vacant Or Me.R_RoomStatus = eRoomStatus.Occupied Or Me.R_RoomStatus = eRoomStatus.House_Use) _
-                And pnlDirty.Visible = True And Me.R_DirtyStatus = eDirtyStatus.Clean And Me.R_InspectedStatus <> eInspectedStatus.None Then
+                And llDirty = True And Me.R_DirtyStatus = eDirtyStatus.Clean And Me.R_InspectedStatus <> eInspectedStatus.None Then
 
                 pnlInspected.Visible = True
+                llInspected = True
             End If
 
             pnlNoLuggageOrOut.Visible = False
             ' Luggage and sleep-out warnings apply to Occupied rooms only.
             If Me.R_RoomStatus = eRoomStatus.Occupied And Me.R_WarningStatus <> eWarningStatus.Normal Then
                 pnlNoLuggageOrOut.Visible = True
+                llWarning = True
             End If
 
             pnlExpectedArrival.Visible = False
@@ -481,6 +485,7 @@ Public Class R_RoomButton
                 Or Me.R_RoomStatus = eRoomStatus.Blocked) Then
 
                 pnlExpectedArrival.Visible = True
+                llExpectedArrival = True
             End If
 
 
@@ -488,6 +493,7 @@ Public Class R_RoomButton
             ' Due out shows only for Occupied and House_Use.
             If Me.R_IsDueOut = True And (Me.R_RoomStatus = eRoomStatus.Occupied Or Me.R_RoomStatus = eRoomStatus.House_Use) Then
                 pnlDueOut.Visible = True
+                llDueOut = True
             End If
 
 
@@ -497,36 +503,38 @@ Public Class R_RoomButton
                 Or Me.R_RoomStatus = eRoomStatus.Blocked) Then
 
                 pnlDiscrepancy.Visible = True
+                llDiscrepancy = True
             End If
 
             pnlExtraBed.Visible = False
             ' Extra bed shows only for Occupied and House_Use.
             If Me.R_IsExtraBed = True And (Me.R_RoomStatus = eRoomStatus.Occupied Or Me.R_RoomStatus = eRoomStatus.House_Use) Then
                 pnlExtraBed.Visible = True
+                llExtraBed = True
             End If
 
-            ' The tooltip lines are taken from the Visible values decided above, in this fixed
-            ' order. Visible reads back False while any parent control is hidden, which drops
-            ' those lines.
-            If pnlDirty.Visible = True Then
+            ' The tooltip lines are taken from the visibility decided above, in this fixed
+            ' order. The local flags are used because Visible reads back False while any parent
+            ' control is hidden.
+            If llDirty = True Then
                 _ToolTip &= vbCrLf & "* " & Me.R_DirtyStatus.ToString().Trim()
             End If
-            If pnlInspected.Visible = True Then
+            If llInspected = True Then
                 _ToolTip &= vbCrLf & "* " & Me.R_InspectedStatus.ToString().Trim()
             End If
-            If pnlNoLuggageOrOut.Visible = True Then
+            If llWarning = True Then
                 _ToolTip &= vbCrLf & "* " & Me.R_WarningStatus.ToString().Trim()
             End If
-            If pnlExtraBed.Visible = True And Me.R_IsExtraBed = True Then
+            If llExtraBed = True And Me.R_IsExtraBed = True Then
                 _ToolTip &= vbCrLf & "* Extra Bed"
             End If
-            If pnlExpectedArrival.Visible = True And Me.R_IsExpectedArrival = True Then
+            If llExpectedArrival = True And Me.R_IsExpectedArrival = True Then
                 _ToolTip &= vbCrLf & "* Expected Arrival"
             End If
-            If pnlDueOut.Visible = True And Me.R_IsDueOut = True Then
+            If llDueOut = True And Me.R_IsDueOut = True Then
                 _ToolTip &= vbCrLf & "* Due Out"
             End If
-            If pnlDiscrepancy.Visible = True And Me.R_IsDiscrepancy = True Then
+            If llDiscrepancy = True And Me.R_IsDiscrepancy = True Then
                 _ToolTip &= vbCrLf & "* Discrepancy"
             End If
         Else
@@ -543,25 +551,28 @@ Public Class R_RoomButton
         pnlSmoking.Visible = False
         If Me.R_SmokingStatus <> eSmokingStatus.None Then
             pnlSmoking.Visible = True
+            llSmoking = True
         End If
 
         pnlConnecting.Visible = False
         If Me.R_IsConnecting = True Then
             pnlConnecting.Visible = True
+            llConnecting = True
         End If
 
         pnlDisability.Visible = False
         If Me.R_IsDisability = True Then
             pnlDisability.Visible = True
+            llDisability = True
         End If
 
-        If pnlSmoking.Visible = True Then
+        If llSmoking = True Then
             _ToolTip &= vbCrLf & "* " & Me.R_SmokingStatus.ToString().Trim()
         End If
-        If pnlConnecting.Visible = True Then
+        If llConnecting = True Then
             _ToolTip &= vbCrLf & "* Connecting Room"
         End If
-        If pnlDisability.Visible = True Then
+        If llDisability = True Then
             _ToolTip &= vbCrLf & "* Disability Room"
         End If
 

@@ -88,6 +88,7 @@ Partial Public Class R_RunProg
                 ' The button must sit on an R_FormBase; otherwise the cast throws and the error is
                 ' reported through loEx.
                 goRadDock = CType(Me.FindForm, R_FormBase).R_DockMenu
+                loDockWindowParent = Nothing
                 Try
                     If _IsFromMenu Then
                         lcProgramId = loProgramAccessDTO.CPROGRAM_ID.Trim
@@ -103,7 +104,7 @@ Partial Public Class R_RunProg
                     ' name; the catch below treats that as a first open. The name must be built
                     ' the same way as in CreateProgram, or an open program is never found and gets
                     ' a second tab.
-                    loDockWindowParent = goRadDock.DockWindows("DockWindowParent" + lcProgramId + lcProgramName)
+                    loDockWindowParent = goRadDock.DockWindows("DockWindowParent" + lcProgramId.Trim + lcProgramName.Trim)
                     Dim llValid As Boolean = True
                     ' If the form sets llValid to False, nothing is opened and any existing tab is
                     ' left as it is.
@@ -133,9 +134,11 @@ Partial Public Class R_RunProg
                 Catch ex As Exception
                     loEx.Add(ex)
                 Finally
-                    ' Runs on every path, activating whatever window loDockWindowParent holds.
+                    ' Runs on every path, activating the window loDockWindowParent holds, if any.
                     ' After CreateProgram, that is the newly added tab.
-                    goRadDock.ActiveWindow = loDockWindowParent
+                    If loDockWindowParent IsNot Nothing Then
+                        goRadDock.ActiveWindow = loDockWindowParent
+                    End If
                 End Try
             End If
 

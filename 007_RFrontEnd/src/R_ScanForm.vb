@@ -112,6 +112,7 @@ Public Class R_ScanForm
 
         Catch ex As Exception
             lRex.Add(ex)
+            Me.Enabled = True
         End Try
 
         If lRex.Haserror Then
@@ -132,7 +133,7 @@ Public Class R_ScanForm
                 Dim lmemoryStream As New MemoryStream()
 
                 Me.PictureBox1.Image.Save(lmemoryStream, ImageFormat.Jpeg)
-                Dim lbytes() As Byte = lmemoryStream.GetBuffer()
+                Dim lbytes() As Byte = lmemoryStream.ToArray()
 
                 goScanButton._SetImageData(lbytes)
             End If

@@ -91,7 +91,7 @@ Public Class R_SecurityPolicyClient
 			llRtn = lcRtn.Svc_R_SecurityPolicyLogon(loSecurityPolicyDto,
 												R_Utility.HashPassword(pcPassword, pcUserId))
 
-			If poSecurityPolicyParameter.cSecurityAndAccountPolicy <> "none" Then
+			If llRtn AndAlso poSecurityPolicyParameter.cSecurityAndAccountPolicy <> "none" Then
 				With loSecurityPolicyDto
 					Dim ldNextUpdatePassword As DateTime
 					If .cNextUpdatePassword IsNot Nothing Then

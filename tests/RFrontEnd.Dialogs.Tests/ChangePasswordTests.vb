@@ -113,4 +113,15 @@ Public Class ChangePasswordTests
         Assert.Equal(R_Utility.HashPassword("Old#Pass1", "tester"), R_Query("SELECT CPASSWORD FROM R_USER_LOGIN WHERE CUSER_ID = 'tester'").Rows(0)(0))
     End Sub
 
+    ''' <summary>A wrong password on an account whose password is due signs nobody in and opens no change-password form.</summary>
+    <Fact>
+    Public Sub WrongPasswordOnDuePassword_OpensNoChangeForm()
+        Dim llSignedIn As Boolean = True
+        R_Execute("INSERT INTO R_USER_LOGIN (CCOMPANY_ID, CUSER_ID, CPASSWORD) VALUES ('C01', 'due2', @p0)", R_Utility.HashPassword("Start#123", "due2"))
+
+        Ui.Run(Sub() llSignedIn = R_SecurityPolicyClient.R_SecurityPolicyLogin(R_SecurityPolicyClient.R_GetSecurityPolicyParameter(), "C01", "due2", "Wrong#123"))
+
+        Assert.False(llSignedIn)
+    End Sub
+
 End Class

@@ -19,7 +19,7 @@ Public Class R_TakingPictureButton
     Private Sub R_TakingPictureButton_Click(sender As Object, e As EventArgs) Handles Me.Click
         Dim loEx As New R_Common.R_Exception
         Try
-            Dim loTakingPictureForm As New R_TakingPictureForm
+            Using loTakingPictureForm As New R_TakingPictureForm
             If loTakingPictureForm IsNot Nothing Then
                 loTakingPictureForm.Owner = FindForm()
                 loTakingPictureForm.goTakingPictureButton = Me
@@ -28,6 +28,7 @@ Public Class R_TakingPictureButton
                     RaiseEvent R_GetResult(_oImageData)
                 End If
             End If
+            End Using
         Catch ex As Exception
             loEx.Add(ex)
         End Try

@@ -13,9 +13,10 @@ Public Class R_TakingPictureForm
 #Region "Attribute"
     Private _frameSource As CameraFrameSource
     ''' <summary>
-    ''' Shared, so every instance of this form reads and replaces the same latest frame.
+    ''' Latest frame from this form's camera. Read and replaced only under _frameLock.
     ''' </summary>
-    Private Shared _latestFrame As Bitmap
+    Private _latestFrame As Bitmap
+    Private ReadOnly _frameLock As New Object
     Private ReadOnly Property CurrentCamera As Camera
         Get
             Return DirectCast(BSAvailableCamera.Current, Camera)
@@ -92,7 +93,13 @@ Public Class R_TakingPictureForm
             ' A copy is shown so the still does not depend on the frame object the camera handed
             ' over. If no frame has arrived yet, _latestFrame is Nothing and the error is shown in
             ' a message box.
-            pbResult.Image = CType(_latestFrame.Clone(), Bitmap)
+            Dim lcOldImage As Image = pbResult.Image
+            SyncLock _frameLock
+                pbResult.Image = CType(_latestFrame.Clone(), Bitmap)
+            End SyncLock
+            If lcOldImage IsNot Nothing Then
+                lcOldImage.Dispose()
+            End If
             rrbSave.Enabled = True
         Catch ex As Exception
             MessageBox.Show(ex.Message)
@@ -129,8 +136,8 @@ Public Class R_TakingPictureForm
                         {"Focal Length (mm)", CameraProperty.Focus},
                         {"Flash", CameraProperty.Flash},
                         {"Brightness", CameraProperty.Brightness},
-                        {"Contrast", CameraProperty.Brightness},
-                        {"Hue", CameraProperty.Contrast},
+                        {"Contrast", CameraProperty.Contrast},
+                        {"Hue", CameraProperty.Hue},
                         {"Saturation", CameraProperty.Saturation},
                         {"Sharpness", CameraProperty.Sharpness},
                         {"Gamma", CameraProperty.Gamma},
@@ -237,15 +244,19 @@ Public Class R_TakingPictureForm
     End Sub
 
     Private Sub drawLatestImage(sender As Object, e As PaintEventArgs)
-        If _latestFrame IsNot Nothing Then
-            ' Drawn from the top-left corner at the frame's own size. StretchImage does not apply
-            ' to painted images, so larger frames are clipped to the box.
-            e.Graphics.DrawImage(_latestFrame, 0, 0, _latestFrame.Width, _latestFrame.Height)
-        End If
+        SyncLock _frameLock
+            If _latestFrame IsNot Nothing Then
+                ' Drawn from the top-left corner at the frame's own size. StretchImage does not apply
+                ' to painted images, so larger frames are clipped to the box.
+                e.Graphics.DrawImage(_latestFrame, 0, 0, _latestFrame.Width, _latestFrame.Height)
+            End If
+        End SyncLock
     End Sub
 
     Private Sub OnImageCaptured(frameSource As IFrameSource, frame As Frame, fps As Double)
-        _latestFrame = frame.Image
+        SyncLock _frameLock
+            _latestFrame = frame.Image
+        End SyncLock
         pbDisplay.Invalidate()
     End Sub
 
@@ -283,8 +294,9 @@ Public Class R_TakingPictureForm
 
                 lcimgbit = CType(pbResult.Image, Bitmap)
                 lcimgbit.Save(lccrtfStream, Imaging.ImageFormat.Jpeg)
-                lcImageByte = lccrtfStream.GetBuffer
+                lcImageByte = lccrtfStream.ToArray()
                 goTakingPictureButton._SetImageData(lcImageByte)
+                pbResult.Image = Nothing
                 lcimgbit.Dispose()
                 lccrtfStream.Close()
             Else

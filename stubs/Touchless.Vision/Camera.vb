@@ -36,6 +36,7 @@ Namespace Touchless.Vision.Camera
         Flash
         Brightness
         Contrast
+        Hue
         Saturation
         Sharpness
         Gamma

@@ -48,6 +48,7 @@ Public Class DeviceTests
     Public Sub TakingPictureButton_CapturesAFrame_AndReturnsItAsJpeg()
         Dim loButton As New R_TakingPictureButton
         Dim lbResult As Byte() = Nothing
+        Dim loShownStill As Image = Nothing
         AddHandler loButton.R_GetResult, Sub(ByRef pbData As Byte()) lbResult = pbData
         Ui.Run(loButton, AddressOf loButton.PerformClick,
                Sub(f)
@@ -56,8 +57,11 @@ Public Class DeviceTests
                    Threading.Thread.Sleep(300)
                    Ui.Find(Of RadButton)(f, "rrbCapture").PerformClick()
                    Ui.Find(Of RadButton)(f, "rrbSave").PerformClick()
+                   loShownStill = Ui.Find(Of PictureBox)(f, "pbResult").Image
                End Sub)
         Assert.Equal(New Size(640, 480), Jpeg(lbResult).Size)
+        ' The dialog is still on screen after Save: its still box must not hold a disposed image (a repaint would throw).
+        Assert.True(loShownStill Is Nothing OrElse loShownStill.Width = 640)
     End Sub
 
     <Fact>

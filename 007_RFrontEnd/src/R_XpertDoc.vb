@@ -58,10 +58,10 @@ Public Class R_XpertDoc
             loProcess.StartInfo = loProcessInfo
 
             loProcess.Start()
-            loProcess.WaitForExit()
 
             Dim lcOutput As String
             lcOutput = loProcess.StandardOutput.ReadToEnd()
+            loProcess.WaitForExit()
 
             ' Any output containing "error", in any letter case, counts as failure, and the
             ' whole output becomes the message.

@@ -86,11 +86,11 @@ Public Class R_MoverUnbound
         Next
 
         If liSelectedRowIndex <> -1 Then
-            Dim loListData As New List(Of String)
+            Dim loListData As New List(Of Object)
             For liColCtr = 0 To _GridUnbound.Columns.Count - 1
-                ' Values are captured through CStr, so the moved row's cells receive String values
-                ' afterwards.
-                loListData.Add(CStr(_GridUnbound.Rows(liSelectedRowIndex).Cells(liColCtr).Value))
+                ' Values are captured as they are, so the moved row's cells keep their original
+                ' types afterwards.
+                loListData.Add(_GridUnbound.Rows(liSelectedRowIndex).Cells(liColCtr).Value)
             Next
 
             ' The click handlers only ask for Up or Down when a neighbour exists; liNewRowIndex is
@@ -128,7 +128,7 @@ Public Class R_MoverUnbound
         _GridUnbound.Rows(piNewRow).IsCurrent = True
     End Sub
 
-    Private Sub _ReshuffleRows(ByVal poList As List(Of String), ByVal piSelectedRow As Integer, ByVal poRange As R_eUnboundMode)
+    Private Sub _ReshuffleRows(ByVal poList As List(Of Object), ByVal piSelectedRow As Integer, ByVal poRange As R_eUnboundMode)
         If poRange = R_eUnboundMode.Top Then
             Dim _TopRowNumber As Integer = 0
             ' A row already at the top is left as it is and is not reselected.

@@ -34,7 +34,7 @@ Public Class R_RadAutoCompleteBox
             If _ConductorGrid Is Nothing Then
                 _Conductor = value
             Else
-                If _Conductor IsNot Nothing Then
+                If value IsNot Nothing Then
                     MsgBox("Cannot set Conductor Source if Conductor Grid Source is set", MsgBoxStyle.Exclamation, "Warning")
                 End If
             End If
@@ -51,7 +51,7 @@ Public Class R_RadAutoCompleteBox
             If _Conductor Is Nothing Then
                 _ConductorGrid = value
             Else
-                If _ConductorGrid IsNot Nothing Then
+                If value IsNot Nothing Then
                     MsgBox("Cannot set Conductor Grid Source if Conductor Source is set", MsgBoxStyle.Exclamation, "Warning")
                 End If
 

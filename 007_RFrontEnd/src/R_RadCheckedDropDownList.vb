@@ -32,11 +32,11 @@ Public Class R_RadCheckedDropDownList
         End Get
         Set(ByVal value As R_Conductor)
             ' Only one source is held. While a grid source is set, the new value is not stored,
-            ' and the warning shows only if a conductor is also already held.
+            ' and the warning shows when a conductor is being assigned.
             If _ConductorGrid Is Nothing Then
                 _Conductor = value
             Else
-                If _Conductor IsNot Nothing Then
+                If value IsNot Nothing Then
                     MsgBox("Cannot set Conductor Source if Conductor Grid Source is set", MsgBoxStyle.Exclamation, "Warning")
                 End If
             End If
@@ -52,7 +52,7 @@ Public Class R_RadCheckedDropDownList
             If _Conductor Is Nothing Then
                 _ConductorGrid = value
             Else
-                If _ConductorGrid IsNot Nothing Then
+                If value IsNot Nothing Then
                     MsgBox("Cannot set Conductor Grid Source if Conductor Source is set", MsgBoxStyle.Exclamation, "Warning")
                 End If
             End If

@@ -116,11 +116,11 @@ Partial Public MustInherit Class R_RadGridViewBase
         End Get
         Set(Value As R_Conductor)
             ' While a grid conductor is attached, a plain conductor is never stored; the warning
-            ' only shows if one was already set, otherwise the value is silently dropped.
+            ' shows when one is being assigned.
             If _ConductorGrid Is Nothing Then
                 _Conductor = Value
             Else
-                If _Conductor IsNot Nothing Then
+                If Value IsNot Nothing Then
                     MsgBox("Cannot set Conductor Source if Conductor Grid Source is set", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "Warning")
                 End If
             End If

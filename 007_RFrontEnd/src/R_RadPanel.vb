@@ -33,12 +33,12 @@ Public Class R_RadPanel
             Return _Conductor
         End Get
         Set(value As R_Conductor)
-            ' With a grid conductor present the value is dropped; the warning shows only if
-            ' _Conductor already holds one as well.
+            ' With a grid conductor present the value is dropped; the warning shows when a
+            ' conductor is being assigned.
             If _ConductorGrid Is Nothing Then
                 _Conductor = value
             Else
-                If _Conductor IsNot Nothing Then
+                If value IsNot Nothing Then
                     MsgBox("Cannot set Conductor Source if Conductor Grid Source is set", MsgBoxStyle.Exclamation, "Warning")
                 End If
             End If
@@ -54,7 +54,7 @@ Public Class R_RadPanel
             If _Conductor Is Nothing Then
                 _ConductorGrid = value
             Else
-                If _ConductorGrid IsNot Nothing Then
+                If value IsNot Nothing Then
                     MsgBox("Cannot set Conductor Grid Source if Conductor Source is set", MsgBoxStyle.Exclamation, "Warning")
                 End If
             End If

@@ -23,11 +23,11 @@ Public Class R_RadScheduler
     Public Property R_ConductorGridSource() As R_ConductorGrid Implements R_IEnableConductor.R_ConductorGridSource
         Set(ByVal value As R_ConductorGrid)
             ' Only one source may be held. While a conductor is set, the grid value is dropped,
-            ' and the warning shows only if a grid source is also already present.
+            ' and the warning shows when a grid source is being assigned.
             If _Conductor Is Nothing Then
                 _ConductorGrid = value
             Else
-                If Not _ConductorGrid Is Nothing Then
+                If Not value Is Nothing Then
                     MsgBox("Cannot set Conductor Grid Source if Conductor Source is set", MsgBoxStyle.Exclamation, "Warning")
                 End If
             End If
@@ -44,7 +44,7 @@ Public Class R_RadScheduler
             If _ConductorGrid Is Nothing Then
                 _Conductor = value
             Else
-                If Not _Conductor Is Nothing Then
+                If Not value Is Nothing Then
                     MsgBox("Cannot set Conductor Source if Conductor Grid Source is set", MsgBoxStyle.Exclamation, "Warning")
                 End If
             End If

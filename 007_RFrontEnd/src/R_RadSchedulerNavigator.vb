@@ -22,11 +22,11 @@ Public Class R_RadSchedulerNavigator
     Public Property R_ConductorGridSource() As R_ConductorGrid Implements R_IEnableConductor.R_ConductorGridSource
         Set(ByVal value As R_ConductorGrid)
             ' Only one source is kept. While a conductor is held, a grid value is discarded; the
-            ' warning shows only when a grid source is also already set.
+            ' warning shows when a grid source is being assigned.
             If _Conductor Is Nothing Then
                 _ConductorGrid = value
             Else
-                If Not _ConductorGrid Is Nothing Then
+                If Not value Is Nothing Then
                     MsgBox("Cannot set Conductor Grid Source if Conductor Source is set", MsgBoxStyle.Exclamation, "Warning")
                 End If
             End If
@@ -42,7 +42,7 @@ Public Class R_RadSchedulerNavigator
             If _ConductorGrid Is Nothing Then
                 _Conductor = value
             Else
-                If Not _Conductor Is Nothing Then
+                If Not value Is Nothing Then
                     MsgBox("Cannot set Conductor Source if Conductor Grid Source is set", MsgBoxStyle.Exclamation, "Warning")
                 End If
             End If

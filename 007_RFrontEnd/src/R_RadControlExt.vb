@@ -40,9 +40,10 @@ Friend Module R_RadControlExt
                     loCultureInfo = Threading.Thread.CurrentThread.CurrentUICulture
                     loRsxMng = New Resources.ResourceManager(lcRsxName + "." + lcRsxBaseName, loTypeRsx.Assembly)
                     loRsxMng.IgnoreCase = True
-                    ' A key missing from the resources returns Nothing and blanks the text. A
+                    ' A key missing from the resources returns Nothing and keeps the text. A
                     ' missing resource file is swallowed silently by the first Catch.
-                    poControl.Text = loRsxMng.GetString(lcRsxId.Trim(), loCultureInfo)
+                    Dim lcText As String = loRsxMng.GetString(lcRsxId.Trim(), loCultureInfo)
+                    If lcText IsNot Nothing Then poControl.Text = lcText
                 End If
             End If
 

@@ -33,8 +33,9 @@ Module R_RadGridViewDataColumnExt
                 loRm = New System.Resources.ResourceManager(lcAssemblyForm & "." & lcResourceName, loClass.Assembly)
                 loRm.IgnoreCase = True
 
-                ' A key that is missing in that resource sets the header to Nothing.
-                poControl.HeaderText = loRm.GetString(poControlLanguage.R_ResourceId.ToString().Trim(), loCurrentCulture)
+                ' A key that is missing in that resource keeps the header.
+                Dim lcText As String = loRm.GetString(poControlLanguage.R_ResourceId.ToString().Trim(), loCurrentCulture)
+                If lcText IsNot Nothing Then poControl.HeaderText = lcText
             End If
         Catch ex As Resources.MissingManifestResourceException
         Catch ex As Exception

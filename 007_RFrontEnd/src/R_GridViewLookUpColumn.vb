@@ -39,7 +39,7 @@ Public Class R_GridViewLookUpColumn
     ''' <summary>
     ''' The title is only stored. Nothing in this class applies it to the column or its editor.
     ''' </summary>
-    <DefaultValue(False)>
+    <DefaultValue(CType(Nothing, String))>
     <Category("Sollania FrontEnd Library")>
     Public Property R_Title() As String
         Get

@@ -38,7 +38,6 @@ Partial Class R_CrystalOptionButton
         Me.R_CrystalButton1.R_ConductorSource = Nothing
         Me.R_CrystalButton1.R_CrystalOption = Me.R_CrystalOption1
         Me.R_CrystalButton1.R_FontType = R_FrontEnd.R_FontTypeEnumeration.eFontType.Reguler
-        Me.R_CrystalButton1.R_NoDataMessage = ""
         Me.R_CrystalButton1.R_ReportTitle = Nothing
         Me.R_CrystalButton1.R_ResourceId = Nothing
         Me.R_CrystalButton1.R_Text = R_eText.R_TextCrystalButton.Ok

@@ -356,6 +356,7 @@ Partial Public Class R_RadGridView
         If R_GridMode = R_eGridMode.Add OrElse R_GridMode = R_eGridMode.Edit Then
 
             Dim loEx As New R_Common.R_Exception
+            Dim llCancel As Boolean = False
 
             If e.KeyCode = Keys.Escape Then
                 Try
@@ -364,8 +365,9 @@ Partial Public Class R_RadGridView
                             Dim lsYesMsg As String = R_Utility.R_GetMessage(GetType(LanreNixResources.Resources_Dummy_Class), "CancelConf", Threading.Thread.CurrentThread.CurrentUICulture, "R_FrontEnd_msgrsc")
                             Dim lsYesHead As String = R_Utility.R_GetMessage(GetType(LanreNixResources.Resources_Dummy_Class), "CancelHeader", Threading.Thread.CurrentThread.CurrentUICulture, "R_FrontEnd_msgrsc")
                             If R_RadMessageBox.Show(lsYesMsg, lsYesHead, MessageBoxButtons.YesNo) = Windows.Forms.DialogResult.No Then
-                                ' This leaves only the inner Try. The outer Finally still runs
-                                ' the unlock and _SetActivePredefined(False).
+                                ' This leaves only the inner Try. The outer Finally then skips
+                                ' the unlock and _SetActivePredefined(False), as the edit goes on.
+                                llCancel = True
                                 Exit Try
                             End If
                         End If
@@ -398,7 +400,7 @@ Partial Public Class R_RadGridView
                     End Try
                 Finally
                     With _oForm
-                        If .R_AlreadyLocked = True Then
+                        If .R_AlreadyLocked = True AndAlso Not llCancel Then
                             If _ConductorGrid IsNot Nothing Then
                                 If _ConductorGrid.R_IsHeader Then
                                     If .R_FindWithLock = True Then
@@ -441,7 +443,7 @@ Partial Public Class R_RadGridView
                         End If
                     End With
 
-                    If _ConductorGrid IsNot Nothing Then
+                    If _ConductorGrid IsNot Nothing AndAlso Not llCancel Then
                         Me._ConductorGrid._SetActivePredefined(False)
                     End If
                 End Try
@@ -568,13 +570,15 @@ Partial Public Class R_RadGridView
     Public Sub R_CancelEdit()
         If Me.R_GridMode = R_eGridMode.Add OrElse Me.R_GridMode = R_eGridMode.Edit Then
             Dim loEx As New R_Exception
+            Dim llCancel As Boolean = False
             Try
                 If Not _lDisableCancelConfirmation Then
                     Dim lsYesMsg As String = R_Utility.R_GetMessage(GetType(LanreNixResources.Resources_Dummy_Class), "CancelConf", Threading.Thread.CurrentThread.CurrentUICulture, "R_FrontEnd_msgrsc")
                     Dim lsYesHead As String = R_Utility.R_GetMessage(GetType(LanreNixResources.Resources_Dummy_Class), "CancelHeader", Threading.Thread.CurrentThread.CurrentUICulture, "R_FrontEnd_msgrsc")
                     If R_RadMessageBox.Show(lsYesMsg, lsYesHead, MessageBoxButtons.YesNo) = Windows.Forms.DialogResult.No Then
-                        ' Exit Try skips only the rollback below. The Finally block still runs
-                        ' its unlock and _SetActivePredefined(False).
+                        ' Exit Try skips the rollback below, and the Finally block skips its
+                        ' unlock and _SetActivePredefined(False), as the edit goes on.
+                        llCancel = True
                         Exit Try
                     End If
                 End If
@@ -623,7 +627,7 @@ Partial Public Class R_RadGridView
                     ' grid whose form finds with lock is skipped here, because that case
                     ' unlocks in CurrentRowChanging. Otherwise a data row is unlocked with a
                     ' clone of its bound item, and a new row is left alone.
-                    If .R_AlreadyLocked = True Then
+                    If .R_AlreadyLocked = True AndAlso Not llCancel Then
                         If _ConductorGrid IsNot Nothing Then
                             If _ConductorGrid.R_IsHeader Then
                                 If .R_FindWithLock = True Then
@@ -675,9 +679,8 @@ Partial Public Class R_RadGridView
                     End If
                 End With
 
-                ' This runs whenever a conductor is present, whether the cancel went ahead,
-                ' was declined or failed.
-                If _ConductorGrid IsNot Nothing Then
+                ' This runs whenever a conductor is present, unless the cancel was declined.
+                If _ConductorGrid IsNot Nothing AndAlso Not llCancel Then
                     Me._ConductorGrid._SetActivePredefined(False)
                 End If
 

@@ -101,7 +101,7 @@ Public Class R_Detail
 
             '#5 Need to lock after open form, 
             'because conductor of child form can be block when the field was fill in conductor of child form.
-            If lcAccessDetail <> "V" Then
+            If lcAccessDetail <> "V" AndAlso loForm IsNot Nothing Then
                 CType(Me.FindForm, R_FormBase).R_LockUnlockSubDetail(R_eLockUnlock.Lock)
             End If
 

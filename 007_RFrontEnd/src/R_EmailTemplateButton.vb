@@ -201,7 +201,11 @@ Public Class R_EmailTemplateButton
                     Else
                         ' Show Non Modul
                         Me.FindForm().Enabled = False
+                        If llLocked Then
+                            AddHandler DirectCast(loFormPopUp, Form).FormClosed, Sub(s, ev) DirectCast(Me.FindForm(), R_FormBase).R_LockUnlockSubDetail(R_eLockUnlock.Unlock)
+                        End If
                         DirectCast(loFormPopUp, Form).Show()
+                        llLocked = False
                     End If
                 Else
                     If llLocked Then

@@ -50,7 +50,7 @@ Public Class R_MoverUpDown
         ' Both grids are frozen for the whole batch and refreshed once by EndUpdate(True).
         _SourceGrid.BeginUpdate()
         _TargetGrid.BeginUpdate()
-
+        Try
         ' Walking from the end appends the items to the other grid in reverse of the list's order.
         For lcounter As Integer = poListEntity.Count - 1 To 0 Step -1
             Dim loTempGridRow As GridViewRowInfo
@@ -70,9 +70,10 @@ Public Class R_MoverUpDown
                 _TargetGrid.DataSource.Add(loTempGridRow.DataBoundItem)
             End If
         Next
-
-        _SourceGrid.EndUpdate(True)
-        _TargetGrid.EndUpdate(True)
+        Finally
+            _SourceGrid.EndUpdate(True)
+            _TargetGrid.EndUpdate(True)
+        End Try
         EnableDisableButton()
     End Sub
 
@@ -80,6 +81,7 @@ Public Class R_MoverUpDown
     Friend Sub CollectRemove(ByVal poListEntity As List(Of GridViewRowInfo))
         _SourceGrid.BeginUpdate()
         _TargetGrid.BeginUpdate()
+        Try
         For lcounter As Integer = poListEntity.Count - 1 To 0 Step -1
             Dim loTempGridRow As GridViewRowInfo
             loTempGridRow = poListEntity(lcounter)
@@ -94,8 +96,10 @@ Public Class R_MoverUpDown
                 _SourceGrid.DataSource.Add(loTempGridRow.DataBoundItem)
             End If
         Next
-        _SourceGrid.EndUpdate(True)
-        _TargetGrid.EndUpdate(True)
+        Finally
+            _SourceGrid.EndUpdate(True)
+            _TargetGrid.EndUpdate(True)
+        End Try
         EnableDisableButton()
     End Sub
 
@@ -225,6 +229,7 @@ Public Class R_MoverUpDown
 
     End Sub
     Private Sub _DataBindingSourceComplete(sender As Object, e As GridViewBindingCompleteEventArgs)
+        If _SourceGrid.DataSource Is Nothing Then Return
         If _SourceGrid.DataSource.Count <= 0 Then
             rrbAdd.Enabled = False
             rrbAddAll.Enabled = False
@@ -234,6 +239,7 @@ Public Class R_MoverUpDown
         End If
     End Sub
     Private Sub _DataBindingTargetComplete(sender As Object, e As GridViewBindingCompleteEventArgs)
+        If _TargetGrid.DataSource Is Nothing Then Return
         If _TargetGrid.DataSource.Count <= 0 Then
             rrbRemove.Enabled = False
             rrbRemoveAll.Enabled = False

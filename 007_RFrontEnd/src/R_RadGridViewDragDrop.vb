@@ -209,7 +209,7 @@ Partial Public Class R_RadGridViewDragDrop
 
         loSourceGrid.BeginUpdate()
         loTargetGrid.BeginUpdate()
-
+        Try
         For i As Integer = loSelectedRows.Count - 1 To 0 Step -1
             Dim lrowTemp As GridViewRowInfo = loSelectedRows(i)
 
@@ -265,9 +265,10 @@ Partial Public Class R_RadGridViewDragDrop
             End If
 
         Next
-
-        loSourceGrid.EndUpdate(True)
-        loTargetGrid.EndUpdate(True)
+        Finally
+            loSourceGrid.EndUpdate(True)
+            loTargetGrid.EndUpdate(True)
+        End Try
     End Sub
 
     ''' <summary>
@@ -295,7 +296,7 @@ Partial Public Class R_RadGridViewDragDrop
 
             Me.BeginUpdate()
             poTargetGrid.BeginUpdate()
-
+            Try
             For i As Integer = 0 To poMoveRows.Count - 1
                 Dim lrowTemp As GridViewRowInfo = poMoveRows(i)
 
@@ -305,9 +306,10 @@ Partial Public Class R_RadGridViewDragDrop
                     DirectCast(poTargetGrid.DataSource, Object).Add(lrowTemp.DataBoundItem)
                 End If
             Next
-
-            Me.EndUpdate(True)
-            poTargetGrid.EndUpdate(True)
+            Finally
+                Me.EndUpdate(True)
+                poTargetGrid.EndUpdate(True)
+            End Try
         Catch ex As Exception
             loEx.Add(ex)
         End Try

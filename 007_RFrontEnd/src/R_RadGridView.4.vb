@@ -116,7 +116,7 @@ Partial Public Class R_RadGridView
             loEx.Add(ex)
         End Try
 
-        If loEx.Haserror Then
+        If loEx.Haserror AndAlso _oForm IsNot Nothing Then
             _oForm.R_DisplayException(loEx)
         End If
     End Sub

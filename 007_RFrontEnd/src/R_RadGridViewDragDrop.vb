@@ -404,7 +404,7 @@ Partial Public Class R_RadGridViewDragDrop
                 loEx.Add(ex)
             End Try
 
-            If loEx.Haserror Then
+            If loEx.Haserror AndAlso _FormOwner IsNot Nothing Then
                 _FormOwner.R_DisplayException(loEx)
             End If
         End If

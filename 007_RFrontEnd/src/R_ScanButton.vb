@@ -27,7 +27,7 @@ Partial Public Class R_ScanButton
         Dim loEx As New R_Common.R_Exception
 
         Try
-            Dim loForm As New R_ScanForm
+            Using loForm As New R_ScanForm
             If loForm IsNot Nothing Then
                 loForm.Owner = Me.FindForm
                 loForm.goScanButton = Me
@@ -37,6 +37,7 @@ Partial Public Class R_ScanButton
                     RaiseEvent R_GetResult(_oImageData)
                 End If
             End If
+            End Using
 
 
         Catch epex As TwainException

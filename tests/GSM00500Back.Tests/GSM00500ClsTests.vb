@@ -5,7 +5,7 @@ Imports R_BackEnd
 Imports Xunit
 
 ''' <summary>
-''' J3: departments through GSM00500Cls as the application server calls it (R_GetRecord, R_Save,
+''' Departments through GSM00500Cls as the application server calls it (R_GetRecord, R_Save,
 ''' R_Delete and the public methods), then the rules behind its PS* refusals.
 ''' </summary>
 Public Class GSM00500ClsTests

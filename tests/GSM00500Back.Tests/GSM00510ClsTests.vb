@@ -4,7 +4,7 @@ Imports R_Common
 Imports Xunit
 
 ''' <summary>
-''' J4: department members through GSM00510Cls as the application server calls it, then the
+''' Department members through GSM00510Cls as the application server calls it, then the
 ''' rules behind its PS* refusals.
 ''' </summary>
 Public Class GSM00510ClsTests

@@ -11,7 +11,7 @@ Imports Xunit
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' The batch of GeneratePDFtoStorageProgram (job J1) through its own Sub Main, in this process, on the SQL Server
+''' The batch of GeneratePDFtoStorageProgram through its own Sub Main, in this process, on the SQL Server
 ''' stand-in database made from db/: each test puts its e-forms in with SQL, runs Main and reads the lines it
 ''' printed, the PDFs and what was stored.
 ''' </summary>

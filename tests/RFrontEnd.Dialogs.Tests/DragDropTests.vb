@@ -2,7 +2,7 @@ Imports System.ComponentModel
 Imports R_FrontEnd
 Imports Xunit
 
-''' <summary>Dragging with the mouse between and inside R_RadListViews and in an R_RadTreeView (J17).</summary>
+''' <summary>Dragging with the mouse between and inside R_RadListViews and in an R_RadTreeView.</summary>
 Public Class DragDropTests
 
     Private Shared Function _Screen() As R_FormBase

@@ -3,7 +3,7 @@ Imports R_FrontEnd
 Imports Telerik.WinControls.UI
 Imports Xunit
 
-''' <summary>R_FormBase's error display (J11), popups with a result (J14), print and inquiry tabs (J13).</summary>
+''' <summary>R_FormBase's error display, popups with a result, print and inquiry tabs.</summary>
 Public Class FormTests
 
     <Fact>

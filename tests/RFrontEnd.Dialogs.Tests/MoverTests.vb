@@ -3,7 +3,7 @@ Imports R_FrontEnd
 Imports Telerik.WinControls.UI
 Imports Xunit
 
-''' <summary>Moving customers between two lists (R_Mover, R_MoverUpDown) and reordering an unbound grid (J17).</summary>
+''' <summary>Moving customers between two lists (R_Mover, R_MoverUpDown) and reordering an unbound grid.</summary>
 Public Class MoverTests
 
     ''' <summary>A screen with a source and a target grid of customers joined by a mover, set up as the designer does.</summary>

@@ -6,7 +6,7 @@ Imports Xunit
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' Job J18: a screen's report button (R_CrystalButton, R_CrystalOptionButton with R_CrystalOption) and CrystalClass
+''' A screen's report button (R_CrystalButton, R_CrystalOptionButton with R_CrystalOption) and CrystalClass
 ''' run the department list layout (Departments.rpt) to the viewer, a PDF, a report file or the printer.
 ''' </summary>
 Public Class CrystalTests

@@ -5,7 +5,7 @@ Imports R_FrontEnd
 Imports Xunit
 
 ''' <summary>
-''' Jobs J19 (R_Pdf.R_EncryptPdf) and J20 (R_XpertDoc.R_GenerateDocument with the document program).
+''' R_Pdf.R_EncryptPdf, and R_XpertDoc.R_GenerateDocument with the document program.
 ''' </summary>
 Public Class DocumentTests
 

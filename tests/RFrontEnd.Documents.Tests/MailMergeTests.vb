@@ -4,7 +4,7 @@ Imports R_FrontEnd
 Imports Xunit
 
 ''' <summary>
-''' Job J21: a screen's mail-merge button merges a letter template with the departments: preview in
+''' A screen's mail-merge button merges a letter template with the departments: preview in
 ''' R_MailMergeForm, then one DOCX per record, or print.
 ''' </summary>
 Public Class MailMergeTests

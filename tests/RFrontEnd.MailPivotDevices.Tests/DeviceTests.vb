@@ -4,7 +4,7 @@ Imports Telerik.WinControls.UI
 Imports Xunit
 
 ''' <summary>
-''' J25: the scanner, camera and crop buttons each hand a JPEG to their R_GetResult handler.
+''' The scanner, camera and crop buttons each hand a JPEG to their R_GetResult handler.
 ''' </summary>
 <Collection("UI")>
 Public Class DeviceTests

@@ -5,7 +5,7 @@ Imports Telerik.WinControls.UI
 Imports Xunit
 
 ''' <summary>
-''' J22: an e-mail composed in R_EmailForm and sent through R_EmailEngineClient; a template edited through
+''' An e-mail composed in R_EmailForm and sent through R_EmailEngineClient; a template edited through
 ''' R_EmailTemplateButton / R_EmailTemplateForm.
 ''' </summary>
 <Collection("UI")>

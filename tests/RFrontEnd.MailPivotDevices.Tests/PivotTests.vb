@@ -6,7 +6,7 @@ Imports Telerik.WinControls.UI
 Imports Xunit
 
 ''' <summary>
-''' J23: R_PivotButton opens R_PivotForm over the caller's list with the program's template (totals, chart,
+''' R_PivotButton opens R_PivotForm over the caller's list with the program's template (totals, chart,
 ''' exports); a template is saved through R_PivotFormSave and deleted, the dropdown (R_PivotTemplateDropDownListUC) reloaded.
 ''' </summary>
 <Collection("UI")>

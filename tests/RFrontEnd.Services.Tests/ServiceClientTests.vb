@@ -7,7 +7,7 @@ Imports Telerik.WinControls.UI
 Imports Xunit
 
 ''' <summary>
-''' J7, J9, J10, J23, J24: 007's service clients against the application server stand-in, on the branches the other
+''' 007's service clients against the application server stand-in, on the branches the other
 ''' test projects leave (lockout, licence, locks, a refused template save, an upload that ends with errors).
 ''' </summary>
 Public Class ServiceClientTests

@@ -2,7 +2,7 @@ Imports R_FrontEnd.R_GolfCalendar
 Imports Xunit
 
 ''' <summary>
-''' J27: the month availability calendar of April 2030, bookable from the 3rd for 20 days, as a golf screen fills it:
+''' The month availability calendar of April 2030, bookable from the 3rd for 20 days, as a golf screen fills it:
 ''' a holiday on the 10th, availability on the 5th (1 of 8 taken) and 6th (9 of 10), a note on the 7th, a day off
 ''' on the 12th; occupancy colours up to 50% green, up to 100% magenta.
 ''' </summary>

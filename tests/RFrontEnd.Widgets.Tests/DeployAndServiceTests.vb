@@ -16,7 +16,7 @@ Public Class HostFixture
 End Class
 
 ''' <summary>
-''' J29: a program started by the launcher loads a module's class on demand (the launcher's remote location is the
+''' A program started by the launcher loads a module's class on demand (the launcher's remote location is the
 ''' Remote folder beside the tests, delivering R_Storage.dll), builds service clients from the configured names, and
 ''' offers the date formats R_DateTimeFormat lists.
 ''' </summary>

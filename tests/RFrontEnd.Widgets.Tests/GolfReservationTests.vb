@@ -4,7 +4,7 @@ Imports R_FrontEnd.R_GolfSlot
 Imports Xunit
 
 ''' <summary>
-''' J26: the tee sheet as a reservation screen uses it. Tee 07:00 has 3 players of R1 on course 1, tee 07:10 has
+''' The tee sheet as a reservation screen uses it. Tee 07:00 has 3 players of R1 on course 1, tee 07:10 has
 ''' 2 players of R2 on course 1; course 2 is empty at both.
 ''' </summary>
 Public Class GolfReservationTests

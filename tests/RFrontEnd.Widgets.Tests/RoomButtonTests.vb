@@ -3,7 +3,7 @@ Imports Telerik.WinControls.UI
 Imports Xunit
 
 ''' <summary>
-''' J28: the room-status map of a front-office screen: rooms 101 and 102 placed on a panel, arranged with the mouse
+''' The room-status map of a front-office screen: rooms 101 and 102 placed on a panel, arranged with the mouse
 ''' in edit mode, the layout saved and loaded again into a new map.
 ''' </summary>
 Public Class RoomButtonTests

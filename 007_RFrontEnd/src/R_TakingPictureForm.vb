@@ -93,12 +93,12 @@ Public Class R_TakingPictureForm
             ' A copy is shown so the still does not depend on the frame object the camera handed
             ' over. If no frame has arrived yet, _latestFrame is Nothing and the error is shown in
             ' a message box.
-            Dim lcOldImage As Image = pbResult.Image
+            Dim loOldImage As Image = pbResult.Image
             SyncLock _frameLock
                 pbResult.Image = CType(_latestFrame.Clone(), Bitmap)
             End SyncLock
-            If lcOldImage IsNot Nothing Then
-                lcOldImage.Dispose()
+            If loOldImage IsNot Nothing Then
+                loOldImage.Dispose()
             End If
             rrbSave.Enabled = True
         Catch ex As Exception

@@ -137,10 +137,6 @@ Public Class R_EmailTemplateButton
 
             'Validate loParam, if not set as input parameter for popup then dont proceed
             If loParam Is Nothing Then
-                If llLocked Then
-                    llLocked = False
-                    DirectCast(Me.FindForm(), R_FormBase).R_LockUnlockSubDetail(R_eLockUnlock.Unlock)
-                End If
                 Exit Sub
             End If
 
@@ -208,10 +204,6 @@ Public Class R_EmailTemplateButton
                         llLocked = False
                     End If
                 Else
-                    If llLocked Then
-                        llLocked = False
-                        DirectCast(Me.FindForm(), R_FormBase).R_LockUnlockSubDetail(R_eLockUnlock.Unlock)
-                    End If
                     Exit Sub
                 End If
             End If
@@ -219,13 +211,10 @@ Public Class R_EmailTemplateButton
         Catch ex As Exception
             ' Exceptions are gathered here and then shown through the host form.
             loEx.Add(ex)
+        Finally
+            ' A lock still held here has no form to release it: none opened, or opening failed.
             If llLocked Then
-                llLocked = False
-                Try
-                    DirectCast(Me.FindForm(), R_FormBase).R_LockUnlockSubDetail(R_eLockUnlock.Unlock)
-                Catch exUnlock As Exception
-                    loEx.Add(exUnlock)
-                End Try
+                DirectCast(Me.FindForm(), R_FormBase).R_LockUnlockSubDetail(R_eLockUnlock.Unlock)
             End If
         End Try
 

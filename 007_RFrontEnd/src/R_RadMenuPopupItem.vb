@@ -136,11 +136,7 @@ Public Class R_RadMenuPopupItem
         End Try
 
         If llLocked Then
-            Try
-                R_FormParent.R_LockUnlockSubDetail(R_eLockUnlock.Unlock)
-            Catch ex As Exception
-                loException.Add(ex)
-            End Try
+            R_FormParent.R_LockUnlockSubDetail(R_eLockUnlock.Unlock)
         End If
 
         If loException.Haserror Then

@@ -97,18 +97,14 @@ Namespace CrystalDecisions.CrystalReports.Engine
         End Sub
 
         ''' <summary>
-        ''' Sets the main report's parameter field pcName; a name only sub-reports have sets theirs.
+        ''' Sets the main report's parameter field pcName.
         ''' </summary>
         Public Sub SetParameterValue(pcName As String, poValue As Object)
-            Dim loMatch As Func(Of ParameterField, Boolean) = Function(x) String.Equals(x.Name, pcName, StringComparison.OrdinalIgnoreCase)
-            Dim loFields As List(Of ParameterField) = _oParameters.Where(loMatch).ToList
-            If loFields.Count = 0 Then loFields = Subreports.SelectMany(Function(x) x._oParameters).Where(loMatch).ToList
-            If loFields.Count = 0 Then Throw New ArgumentException("Invalid parameter field name '" & pcName & "'.")
-            loFields.ForEach(Sub(x) x.Value = poValue)
+            SetParameterValue(pcName, poValue, "")
         End Sub
 
         ''' <summary>
-        ''' Sets the parameter field pcName of the sub-report pcSubreportName.
+        ''' Sets the parameter field pcName of the sub-report pcSubreportName ("" for the main report).
         ''' </summary>
         Public Sub SetParameterValue(pcName As String, poValue As Object, pcSubreportName As String)
             Dim loField As ParameterField = ParameterFields(pcName, pcSubreportName)

@@ -182,7 +182,7 @@ Public Class GSM00500Cls
                                 " , A.DCREATE_DATE as dCreateDate " & _
                                 " ,('[' + convert(varchar,A.IDEPT_LEVEL) + ']'+ ' ' +  RTRIM(A.CDEPT_CODE) + ' ' + A.CDEPT_NAME) as cNodeName " & _
                                 " FROM GSM_DEPARTMENT A (NOLOCK) " & _
-                                " LEFT JOIN GSM_DEPARTMENT C (NOLOCK) ON A.CPARENT_DEPT = C.CDEPT_CODE" & _
+                                " LEFT JOIN GSM_DEPARTMENT C (NOLOCK) ON A.CPROPERTY_ID = C.CPROPERTY_ID AND A.CPARENT_DEPT = C.CDEPT_CODE" & _
                                 "  WHERE A.CPROPERTY_ID ='" + EscapeSql(poParam.CPROPERTY_ID) + "' AND A.CDEPT_CODE='" + EscapeSql(poParam.cDeptCode) + "'")
 
 

@@ -199,10 +199,10 @@ Public Class GSM00510Cls
         Try
 
             ' The inner join on CPARENT_DEPT drops any department whose parent code has no
-            ' GSM_DEPARTMENT row. The parent is matched on code alone, not on property. cNodeName
+            ' GSM_DEPARTMENT row in the same property. cNodeName
             ' example: level 2, code "D01  ", name Sales gives "[2] D01 Sales", because RTRIM
             ' removes the padding from the code.
-            lcQuery = String.Format(" SELECT  A.CPROPERTY_ID as CPROPERTY_ID ,A.CPARENT_DEPT as cParentDept  ,C.CDEPT_NAME AS cParentDeptName  ,A.IDEPT_LEVEL as iDeptLevel  ,A.CDEPT_CODE as cDeptCode" + vbTab + "  ,A.CDEPT_NAME as cDeptName  ,('[' + convert(varchar,A.IDEPT_LEVEL) + ']'+ ' ' +  RTRIM(A.CDEPT_CODE) + ' ' + A.CDEPT_NAME) as cNodeName  FROM GSM_DEPARTMENT A (NOLOCK)  INNER JOIN GSM_DEPARTMENT C (NOLOCK) ON A.CPARENT_DEPT = C.CDEPT_CODE  WHERE   A.CPROPERTY_ID = '" + EscapeSql(poParam.CPROPERTY_ID) + "'  AND A.LEVERYONE_FLAG = 0")
+            lcQuery = String.Format(" SELECT  A.CPROPERTY_ID as CPROPERTY_ID ,A.CPARENT_DEPT as cParentDept  ,C.CDEPT_NAME AS cParentDeptName  ,A.IDEPT_LEVEL as iDeptLevel  ,A.CDEPT_CODE as cDeptCode" + vbTab + "  ,A.CDEPT_NAME as cDeptName  ,('[' + convert(varchar,A.IDEPT_LEVEL) + ']'+ ' ' +  RTRIM(A.CDEPT_CODE) + ' ' + A.CDEPT_NAME) as cNodeName  FROM GSM_DEPARTMENT A (NOLOCK)  INNER JOIN GSM_DEPARTMENT C (NOLOCK) ON A.CPROPERTY_ID = C.CPROPERTY_ID AND A.CPARENT_DEPT = C.CDEPT_CODE  WHERE   A.CPROPERTY_ID = '" + EscapeSql(poParam.CPROPERTY_ID) + "'  AND A.LEVERYONE_FLAG = 0")
 
             loRtn = loDb.SqlExecObjectQuery(Of GSM00510StreamingDTO)(lcQuery, loConn, Nothing)
 

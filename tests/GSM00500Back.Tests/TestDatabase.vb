@@ -30,6 +30,8 @@ Public Module TestDatabase
         "INSERT INTO GSM_PROPERTY_USER (CCOMPANY_ID, CPROPERTY_ID, CUSER_ID) VALUES ('C01', 'P02', 'U02')",
         "INSERT INTO GSM_CENTER (CPROPERTY_ID, CCENTER_CODE, CCENTER_NAME, LACTIVE_FLAG) VALUES ('P01', 'CT1', 'Main Center', 1)",
         "INSERT INTO GSM_CENTER (CPROPERTY_ID, CCENTER_CODE, CCENTER_NAME, LACTIVE_FLAG) VALUES ('P01', 'CT2', 'Old Center', 0)",
+        C_DEPARTMENT & "('P00', 'FIN', 'Finance Elsewhere', '', 1, 0, 1)",
+        C_DEPARTMENT & "('P00', 'R05', 'Root Elsewhere', '', 0, 1, 1)",
         C_DEPARTMENT & "('P01', 'R01', 'All Departments', '', 0, 1, 1)",
         C_DEPARTMENT & "('P01', 'FIN', 'Finance', 'R01', 1, 0, 1)",
         C_DEPARTMENT & "('P01', 'ACC', 'Accounting', 'FIN', 2, 0, 1)",

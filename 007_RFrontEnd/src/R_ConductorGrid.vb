@@ -751,17 +751,14 @@ Public Class R_ConductorGrid
 
     Public Sub EndInit() Implements System.ComponentModel.ISupportInitialize.EndInit
         Try
-            ' The form is found from the grid first. The branches below run only when _oForm is
-            ' already set, and then replace it from the first Control in the first non-empty
-            ' collection.
+            ' The form is found from the grid first. Without a grid it is found from the first
+            ' Control in the first non-empty collection.
             If _oForm Is Nothing Then
                 If _oGrid IsNot Nothing Then
                     _oForm = DirectCast(_oGrid.FindForm(), R_FormBase)
                 ElseIf _oGridBase IsNot Nothing Then
                     _oForm = DirectCast(_oGridBase.FindForm(), R_FormBase)
-                End If
-            Else
-                If _oColEnableAdd.Count > 0 Then
+                ElseIf _oColEnableAdd.Count > 0 Then
                     For Each loObj As Object In _oColEnableAdd
                         If TypeOf (loObj) Is Control Then
                             _oForm = DirectCast(DirectCast(loObj, Control).FindForm(), R_FormBase)
@@ -782,8 +779,8 @@ Public Class R_ConductorGrid
                             Exit For
                         End If
                     Next
-                ElseIf _oColEnableHasData.Count > 0 Then
-                    For Each loObj As Object In _oColEnableHasData
+                ElseIf _oColEnableOther.Count > 0 Then
+                    For Each loObj As Object In _oColEnableOther
                         If TypeOf (loObj) Is Control Then
                             _oForm = DirectCast(DirectCast(loObj, Control).FindForm(), R_FormBase)
                             Exit For

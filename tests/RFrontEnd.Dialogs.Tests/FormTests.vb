@@ -44,6 +44,25 @@ Public Class FormTests
         Assert.True(loHeights(1) > loHeights(0), String.Join(",", loHeights))
     End Sub
 
+    ''' <summary>A header R_ConductorGrid without a grid finds its form through a button it enables, and registers there.</summary>
+    <Fact>
+    Public Sub ConductorGridWithoutGrid_RegistersOnTheFormOfItsButtons()
+        Ui.Run(Sub()
+                   For Each lcEnable As String In {"R_EnableADD", "R_EnableOTHER"}
+                       Using loScreen As New R_FormBase
+                           Dim loConductor As New R_ConductorGrid With {.R_IsHeader = True}
+                           Dim loButton As New R_RadButton
+                           CType(loConductor, ComponentModel.ISupportInitialize).BeginInit()
+                           loScreen.Controls.Add(loButton)
+                           loButton.R_ConductorGridSource = loConductor
+                           CallByName(loButton, lcEnable, CallType.Let, True)
+                           CType(loConductor, ComponentModel.ISupportInitialize).EndInit()
+                           Assert.Same(loConductor, loScreen.R_ConductorHeader)
+                       End Using
+                   Next
+               End Sub)
+    End Sub
+
     Private Shared Function _PopUpScreen(poResults As List(Of String), poPick As PickCustomerForm) As R_FormBase
         Dim loScreen As New R_FormBase With {.Name = "OrderScreen"}
         Dim loButton As New R_PopUp With {.Name = "btnPick"}

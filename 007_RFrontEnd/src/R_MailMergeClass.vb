@@ -306,20 +306,19 @@ Friend Class R_MailMergeClass
         Try
             loRichEditor.R_SetDocument(poDocByte)
             loRichEditor.R_SetMailMergeDataSource(poData)
-            If Not _SplitFile Then
-                loDoc = loRichEditor.R_DoMailMerge(False)
+            ' Each record starts on a new page, so the split-file option prints the same letters.
+            loDoc = loRichEditor.R_DoMailMerge(False)
 
-                ' The merged document must replace the template in the editor and its element tree
-                ' must be rebuilt before printing. Otherwise the unmerged template would be
-                ' printed.
-                loRichEditor.Document = loDoc
-                loRichEditor.LoadElementTree()
-                ' Lets pending window messages run so the editor can lay out the new document
-                ' before Print.
-                Application.DoEvents()
+            ' The merged document must replace the template in the editor and its element tree
+            ' must be rebuilt before printing. Otherwise the unmerged template would be
+            ' printed.
+            loRichEditor.Document = loDoc
+            loRichEditor.LoadElementTree()
+            ' Lets pending window messages run so the editor can lay out the new document
+            ' before Print.
+            Application.DoEvents()
 
-                loRichEditor.Print(True)
-            End If
+            loRichEditor.Print(True)
 
         Catch ex As Exception
             loEx.Add(ex)

@@ -32,14 +32,16 @@ Public Class MailMergeTests
 
     ''' <summary>
     ''' The print dialog opens and the user prints: the letters go to the printer (tests/run starts a print server
-    ''' with one printer) and no error follows.
+    ''' with one printer) and no error follows, whether or not the letters are split into files.
     ''' </summary>
     <Fact>
     Public Sub Print_PrintsTheMergedLetters()
-        Dim loShown = Ui.OnScreen(Function() _MailMerge(New R_MailMergeButton With {.R_MailMergeOutput = R_eMailMergeOutputOption.Print}), Sub(poButton) poButton.PerformClick())
+        For Each llSplit As Boolean In {False, True}
+            Dim loShown = Ui.OnScreen(Function() _MailMerge(New R_MailMergeButton With {.R_MailMergeOutput = R_eMailMergeOutputOption.Print, .R_SplitFile = llSplit}), Sub(poButton) poButton.PerformClick())
 
-        Assert.Contains("Number of &copies:", loShown(0))
-        Assert.Single(loShown)
+            Assert.Contains("Number of &copies:", loShown(0))
+            Assert.Single(loShown)
+        Next
     End Sub
 #End Region
 

@@ -43,10 +43,10 @@ Public Class R_GridViewCheckedComboBoxDataItem
     End Sub
 
     Private Sub item_PropertyChanged(sender As Object, e As System.ComponentModel.PropertyChangedEventArgs)
-        ' The bound item must be a RadListDataItem, since its Selected flag is copied into
+        ' A bound RadListDataItem gives its Selected flag to Checked; any other bound item its own
         ' Checked.
         If e.PropertyName = "Checked" Then
-            [Checked] = (TryCast(DataBoundItem, RadListDataItem)).Selected
+            [Checked] = If(TypeOf DataBoundItem Is RadListDataItem, (TryCast(DataBoundItem, RadListDataItem)).Selected, DataBoundItem.Checked)
         End If
     End Sub
 End Class

@@ -306,7 +306,7 @@ Friend Class R_MailMergeClass
         Try
             loRichEditor.R_SetDocument(poDocByte)
             loRichEditor.R_SetMailMergeDataSource(poData)
-            ' Each record starts on a new page, so the split-file option prints the same letters.
+            ' Print ignores the split-file option: every record already starts on a new page.
             loDoc = loRichEditor.R_DoMailMerge(False)
 
             ' The merged document must replace the template in the editor and its element tree
